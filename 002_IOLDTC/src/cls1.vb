@@ -1,0 +1,23 @@
+Public MustInherit Class cls1
+    Public Enum eMD
+        Master = 4711
+        Device = 815
+    End Enum
+
+    Public Structure sC7
+        Public EnableLogin As Boolean
+        Public PW_Op As String
+        Public PW_Ma As String
+        Public PW_Sp As String
+        Public PW_Time As Integer
+    End Structure
+
+    Public MustOverride Function C1(ByVal Check As Long) As String
+    Public MustOverride Function C2() As String
+    Public MustOverride Function C21() As String
+    Public MustOverride Function C3() As String
+    Public MustOverride Sub C4(ByVal opc As Integer)
+    Public MustOverride Function C5() As String
+    Public MustOverride Function C6(ByVal MD As eMD) As String()
+    Public MustOverride Function C7() As sC7
+End Class

@@ -630,12 +630,12 @@ Public Class clsIODD
         If index = 16001 And VSCNP = True Then
             Select Case defaultValue
                 Case "IO-Link wireless"
-                    If (Custom.AddIn.C8 And Custom.AddIn.CustomFeatureWireless) > 0 Then IOLCommNetProfile = New clsIOLCommNetProfile(eIOLCommNetProfile.IOLinkWireless, "")
+                    If (Custom.AddIn.C8 And Custom.AddIn.CustomFeatureWireless) > 0 Then IOLCommNetProfile = New clsIOLCommNetProfile(eIOLCommNetProfile.IOLinkWireless, "") With {.IOLRevision = IOLCommNetProfile.IOLRevision}
                 Case "IO-Link function block"
-                    If (Custom.AddIn.C8 And Custom.AddIn.CustomFunctionBlock) > 0 Then IOLCommNetProfile = New clsIOLCommNetProfile(eIOLCommNetProfile.IOFunctionBlock, "")
+                    If (Custom.AddIn.C8 And Custom.AddIn.CustomFunctionBlock) > 0 Then IOLCommNetProfile = New clsIOLCommNetProfile(eIOLCommNetProfile.IOFunctionBlock, "") With {.IOLRevision = IOLCommNetProfile.IOLRevision}
                 Case Else
                     'TechnologyInterfaces
-                    If (Custom.AddIn.C8 And Custom.AddIn.CustomTechnologyInterfaces) > 0 Then IOLCommNetProfile = New clsIOLCommNetProfile(eIOLCommNetProfile.TechnologyInterfaces, defaultValue)
+                    If (Custom.AddIn.C8 And Custom.AddIn.CustomTechnologyInterfaces) > 0 Then IOLCommNetProfile = New clsIOLCommNetProfile(eIOLCommNetProfile.TechnologyInterfaces, defaultValue) With {.IOLRevision = IOLCommNetProfile.IOLRevision}
             End Select
         End If
     End Sub
@@ -834,7 +834,7 @@ Public Class clsIODD
         ' happens before the variable scan, which can replace IOLCommNetProfile again.
         If InStr(ProfileBody.DeviceFunction.Features.profileCharacteristic, "32800") > 0 Then
             If (Custom.AddIn.C8 And Custom.AddIn.CustomFeatureSafety) > 0 Then
-                IOLCommNetProfile = New clsIOLCommNetProfile(eIOLCommNetProfile.IOFunctionBlockSafety, "")
+                IOLCommNetProfile = New clsIOLCommNetProfile(eIOLCommNetProfile.IOFunctionBlockSafety, "") With {.IOLRevision = IOLCommNetProfile.IOLRevision}
             End If
         End If
         If all Then
@@ -1422,9 +1422,8 @@ Public Class clsIODD
         ' earlier read or ReadExternalTextDocument appended. Slot 0 is always the primary
         ' language.
         sPath = "IODevice\ExternalTextCollection\PrimaryLanguage"
-        ' xml:lang must be the exact name of a clsText.e_Language member. Otherwise Enum.Parse
-        ' throws ArgumentException, and ReadIODD does not catch it.
-        ExternalTextCollection.Language(0).xmllang = [Enum].Parse(GetType(clsText.e_Language), xLib.XmlGetValue(sXMLIODD, sPath, "xml:lang"))
+        ' xml:lang names a clsText.e_Language member; any other language gives -1 (GetLanguage).
+        ExternalTextCollection.Language(0).xmllang = GetLanguage(xLib.XmlGetValue(sXMLIODD, sPath, "xml:lang"))
         sPath = "IODevice\ExternalTextCollection\PrimaryLanguage\Text"
         iAnz = xLib.XmlGetNumberOfElements(sXMLIODD, sPath)
         For iS0 = 0 To iAnz - 1
@@ -1462,7 +1461,7 @@ Public Class clsIODD
             ReDim Preserve ExternalTextCollection.Language(iCuLang)
             sPath = "IODevice\ExternalTextCollection\Language(" & (iCuLang - 1) & ")"
             i = iCuLang
-            ExternalTextCollection.Language(i).xmllang = [Enum].Parse(GetType(clsText.e_Language), xLib.XmlGetValue(sXMLIODD, sPath, "xml:lang"))
+            ExternalTextCollection.Language(i).xmllang = GetLanguage(xLib.XmlGetValue(sXMLIODD, sPath, "xml:lang"))
             sPath = "IODevice\ExternalTextCollection\Language(" & (iCuLang - 1) & ")\Text"
             iTextAnzahl = xLib.XmlGetNumberOfElements(sXMLIODD, sPath)
             For iS0 = 0 To iTextAnzahl - 1
@@ -2209,6 +2208,12 @@ Public Class clsIODD
         Next
 
         Return True
+    End Function
+
+    ' A language outside clsText.e_Language is kept as -1, which no selection matches.
+    Private Function GetLanguage(ByVal xmllang As String) As clsText.e_Language
+        If [Enum].IsDefined(GetType(clsText.e_Language), xmllang) Then Return [Enum].Parse(GetType(clsText.e_Language), xmllang)
+        Return -1
     End Function
 
     '-------------------------------------------------------------------------------

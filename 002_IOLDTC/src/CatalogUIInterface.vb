@@ -5,6 +5,8 @@ Public Interface CatalogUIInterface
         FromFile
         FromDir
         FromDirAndSubDir
+        Selected = FromFile
+        IODD = FromFile
     End Enum
     Class clsVariant
         Public Name As String = ""
@@ -18,9 +20,12 @@ Public Interface CatalogUIInterface
         Public DeviceFamily As String = ""
         Public DeviceName As String = ""
         Public DeviceVariant() As clsVariant
+        Public IOLCommNetworkProfile As modCommNetProfile.clsIOLCommNetProfile = Nothing
+        Public FBCommNetworkProfile As modCommNetProfile.clsFBCommNetProfile = Nothing
+        Public StandAloneModeSupported As Boolean = True
     End Class
 
     Function ImportDeviceTypes(ByVal Path As String, ByVal Range As eRange, Optional ByVal DDFile As String = "") As clsErr.Code
-    Sub DeleteDeviceType(ByVal Key As String)
+    Function DeleteDeviceType(ByVal Key As String) As Boolean
     Function GetCatalogInfoDeviceType(ByRef NextKey As String) As clsCatalogInfo
 End Interface

@@ -61,6 +61,7 @@ Public Module modCommon
         hex
         dec
         chr
+        [char] = chr
     End Enum
 
     Public Function msg(ByVal TextId As String, ByVal DefaultText As String) As String

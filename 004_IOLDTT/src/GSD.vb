@@ -70,6 +70,7 @@ Public Class clsGSDDP
                    If GetModulDefinition(Module_) = False Then Return False
                ElseIf UCase(Left(ZLine(ILine), 14)) = UCase("SlotDefinition") Then
                    SlotDefinition = GetSubLines(ZLine, ILine, "EndSlotDefinition")
+                   If GetSlotDefinition(SlotDefinition) = False Then Return False
                ElseIf UCase(Left(ZLine(ILine), 16)) = UCase("X_Unit_Diag_Area") Then
                    X_Unit_Diag_Area = GetSubLines(ZLine, ILine, "X_Unit_Diag_Area_End")
                ElseIf UCase(Left(ZLine(ILine), 12)) = UCase("UnitDiagType") Then

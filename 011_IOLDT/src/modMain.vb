@@ -1,0 +1,8 @@
+Module modMain
+    <STAThread()>
+    Sub Main()
+        Application.EnableVisualStyles()
+        Application.SetCompatibleTextRenderingDefault(False)
+        Application.Run(New frmMain)
+    End Sub
+End Module

@@ -53,6 +53,8 @@ Public Class clsIODD
         rw
         ro
         wo 'ro and wo not defined in ISO15745 Part 1
+        [ReadOnly] = ro
+        [WriteOnly] = wo
     End Enum
     Public Enum eEncoding
         none
@@ -79,6 +81,7 @@ Public Class clsIODD
         GD
         TQ
         SR
+        Reserved = none
     End Enum
     Public Enum eWireFunction
         ''' <summary>
@@ -92,6 +95,7 @@ Public Class clsIODD
         Other
         CQ
         notDefined
+        Reserved = notDefined
     End Enum
     Public Enum eConnectionTypeT
         none

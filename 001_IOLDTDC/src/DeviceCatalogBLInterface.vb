@@ -7,6 +7,10 @@ Public MustInherit Class DeviceCatalogBLInterface
     ''' QuickScan reads only what the connectivity check needs.
     ''' </summary>
     Public MustOverride Function DeviceType(ByVal catalogKey As String, ByVal QuickScan As Boolean) As clsDeviceType
+    ''' <summary>
+    ''' The catalog key ("D_n") of the device type with these IDs; "" when the catalog has none.
+    ''' </summary>
+    Public MustOverride Function GetCatalogKey(ByVal VendorID As Integer, ByVal DeviceID As Integer) As String
     Public MustOverride ReadOnly Property StdEventCollection() As clsDeviceType.clsEvent()
     Public MustOverride ReadOnly Property StdErrorCollection() As clsDeviceType.clsErrorType()
 End Class

@@ -152,6 +152,11 @@ Public Class clsDeviceCatalog
         Return New clsDeviceType(IODD, FileName(d), Std, Units, IODDLanguage)
     End Function
 
+    Public Overrides Function GetCatalogKey(ByVal VendorID As Integer, ByVal DeviceID As Integer) As String
+        Dim ix As Integer = Devices.FindIndex(Function(d) Not IsNothing(d) AndAlso d.IODD.ProfileBody.DeviceIdentity.vendorId = VendorID AndAlso d.IODD.ProfileBody.DeviceIdentity.deviceId = DeviceID)
+        Return If(ix < 0, "", "D_" & ix)
+    End Function
+
     Public Overrides ReadOnly Property StdEventCollection() As clsDeviceType.clsEvent()
         Get
             Return clsDeviceType.StdEventCollection(Std, IODDLanguage)

@@ -297,7 +297,7 @@ Public Class clsDeviceType
     ''' A device GUI plug-in of the device type; nothing in the program loads one.
     ''' </summary>
     Public Class clsDeviceGUI
-        Public ucIODI As Control = Nothing
+        Public ucIODI As IOLDT_IODI.clsUcIODI = Nothing
     End Class
 #End Region
 

@@ -43,6 +43,36 @@ Public Module modCommon
     Public Const QM As String = """"
 
     '---------------------------------------------------------------------------------------------------------------
+    ' Adresse der letzten gezielten Master-Suche ("" = Suche wie beim Öffnen)
+    '---------------------------------------------------------------------------------------------------------------
+    Public DefaultSearchIP As String = ""
+
+    '---------------------------------------------------------------------------------------------------------------
+    ' Ordner für heruntergeladene IODD-Archive (wird bei Bedarf angelegt)
+    '---------------------------------------------------------------------------------------------------------------
+    Public ReadOnly Property cTempDownloads() As String
+        Get
+            Dim Folder As String = PathUserData & "\Temp Downloads"
+            My.Computer.FileSystem.CreateDirectory(Folder)
+            Return Folder
+        End Get
+    End Property
+
+    '---------------------------------------------------------------------------------------------------------------
+    ' UnzipTo: entpackt ein ZIP-Archiv in einen Ordner, vorhandene Dateien werden überschrieben
+    '---------------------------------------------------------------------------------------------------------------
+    Public Sub UnzipTo(ByVal ZipFile As String, ByVal Folder As String)
+        Using Archive As IO.Compression.ZipArchive = IO.Compression.ZipFile.OpenRead(ZipFile)
+            For Each Entry In Archive.Entries
+                If Entry.Name = "" Then Continue For
+                Dim Target As String = Folder & "\" & Entry.FullName.Replace("/", "\")
+                My.Computer.FileSystem.CreateDirectory(GetPath(Target))
+                IO.Compression.ZipFileExtensions.ExtractToFile(Entry, Target, True)
+            Next
+        End Using
+    End Sub
+
+    '---------------------------------------------------------------------------------------------------------------
     ' IODD Library
     '---------------------------------------------------------------------------------------------------------------
     Public xLib As New clsXML

@@ -1,10 +1,8 @@
-Partial Public Class ucCatalog
-
     ''' <summary>
     ''' Filter state for the catalog tree. Device lists come from the device catalog and master
     ''' lists from the master catalog.
     ''' </summary>
-    Friend Class clsUIInfo
+    Public Class ucCatalog_clsUIInfo
 
         Private vMCtg As IOLDT_C.CatalogUIInterface
         Private vDCtg As IOLDT_C.CatalogUIInterface
@@ -68,7 +66,7 @@ Partial Public Class ucCatalog
         ''' IsDefault, stored expansion, the selected node and the catalog references are not
         ''' copied.
         ''' </summary>
-        Friend Sub CopyCatalogUIInfoTo(ByRef CatalogUIInfo As clsUIInfo)
+        Friend Sub CopyCatalogUIInfoTo(ByRef CatalogUIInfo As ucCatalog_clsUIInfo)
 
             With CatalogUIInfo
 
@@ -304,7 +302,7 @@ Partial Public Class ucCatalog
         End Sub
 
 
-        Friend Function FilterResult(ByVal DeviceType As clsNodeKey.eDeviceType, ByVal VendorName As String, ByVal DeviceFamily As String, ByVal DeviceName As String, ByRef DeviceVariants() As IOLDT_C.CatalogUIInterface.clsVariant, ByVal IOLCommNetworkProfile As IOLDT_C.modCommNetProfile.clsIOLCommNetProfile, ByVal FBCommNetworkProfile As IOLDT_C.modCommNetProfile.clsFBCommNetProfile, ByVal DragDropToTopo As Boolean) As Boolean
+        Friend Function FilterResult(ByVal DeviceType As ucCatalog_clsNodeKey.eDeviceType, ByVal VendorName As String, ByVal DeviceFamily As String, ByVal DeviceName As String, ByRef DeviceVariants() As IOLDT_C.CatalogUIInterface.clsVariant, ByVal IOLCommNetworkProfile As IOLDT_C.modCommNetProfile.clsIOLCommNetProfile, ByVal FBCommNetworkProfile As IOLDT_C.modCommNetProfile.clsFBCommNetProfile, ByVal DragDropToTopo As Boolean) As Boolean
 
             Dim Result As Boolean = False
 
@@ -315,7 +313,7 @@ Partial Public Class ucCatalog
 
             Select Case DeviceType
 
-                Case clsNodeKey.eDeviceType.Device
+                Case ucCatalog_clsNodeKey.eDeviceType.Device
 
                     Dim tmp As Boolean
 
@@ -361,7 +359,7 @@ Partial Public Class ucCatalog
 
                     Result = Result And tmp
 
-                Case clsNodeKey.eDeviceType.Master
+                Case ucCatalog_clsNodeKey.eDeviceType.Master
 
                     For j = 0 To MasterVendor.Length - 1
                         If LCase(MasterVendor(j).Name) = LCase(VendorName) And MasterVendor(j).selected And (DragDropToTopo Or ShowAllSupportedMasters) Then
@@ -636,5 +634,3 @@ Partial Public Class ucCatalog
         End Sub
 
     End Class
-
-End Class

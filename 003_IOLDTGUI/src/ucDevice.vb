@@ -131,7 +131,7 @@ Public Class ucDevice
             End If
 
             'set IODD
-            If (AddIn.C8 And AddIn.CustomV5) > 0 Then
+            If (Custom.AddIn.C8 And Custom.AddIn.CustomV5) > 0 Then
                 UcIODD1.IODD = pD.DeviceType.UsedIODD
             Else
                 TC.TabPages.RemoveByKey("TPIODD")

@@ -20,7 +20,7 @@ Public Class ucGeneric
     Private Delegate Sub D_ViewPDOUT(ByRef ProcessData() As CI.clsProcessData, ByRef err As CI.eError)
     Private Delegate Sub dlg_open(ByRef pD As Device_Interface, ByVal pUserRole As eUserRole)
     Private Delegate Sub dlg_open1(ByVal Port As UInteger, ByVal Index As Integer, ByVal subindex As Integer, ByRef data() As Byte, ByRef IOL_ErrorCode As UShort, ByRef err As CI.eError)
-    Private Delegate Sub dlg_EventIndication(ByVal Evt As clsEvent)
+    Private Delegate Sub dlg_EventIndication(ByVal Evt As IOLDT_IODI.iIODI.clsEvent)
 
     Private D As Device_Interface
     Private vUserRole As eUserRole
@@ -220,7 +220,7 @@ Public Class ucGeneric
     ''' Write Event information to the Message Box
     ''' </summary>
     ''' <param name="Evt"></param>
-    Public Sub EventIndication(ByVal Evt As clsEvent)
+    Public Sub EventIndication(ByVal Evt As IOLDT_IODI.iIODI.clsEvent)
         If tbMessages.InvokeRequired Then
             Dim dlg As New dlg_EventIndication(AddressOf EventIndication)
             tbMessages.Invoke(dlg, New Object() {Evt})

@@ -53,7 +53,7 @@ Public Class ucIODD
 
         ' Flag bit test; without the editor add-in, every editing tool is hidden, and with it they
         ' stay disabled until TS_Edit is pressed.
-        If (C8() And IOLDT_C.modCommon.Custom.AddIn.CustomIODDEditor) > 0 Then
+        If (Custom.AddIn.C8() And IOLDT_C.modCommon.Custom.AddIn.CustomIODDEditor) > 0 Then
             IODDEdit = True
             EnableEditButtons(False)
             Checker = New clsChecker(tbOutput)

@@ -97,7 +97,6 @@ Partial Public Class ucMaster
     ''' SetCursor is handed to clsMasterGoOnline and may be called off the UI thread, so it invokes
     ''' itself when needed.
     ''' </summary>
-    Private Delegate Sub D_SetCursor(ByVal WaitCursor As Boolean)
     Private Sub SetCursor(ByVal WaitCursor As Boolean)
         If Me.InvokeRequired = True Then
             Dim d As New D_SetCursor(AddressOf SetCursor)
@@ -181,7 +180,6 @@ Partial Public Class ucMaster
     Private Sub GoOnline2(ByVal Port As UInt32, ByRef err As CI.eError)
     End Sub
 
-    Private Delegate Sub dlg_MCS_Indication(ByRef MCS As Byte)
     ''' <summary>
     ''' Bits are checked in this order: 16 means a PLC connection was rejected, 1 or 2 means a PLC
     ''' holds the master. The state is stored only when bit 1 is clear. For example, MCS = 2 goes

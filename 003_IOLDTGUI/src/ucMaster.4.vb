@@ -224,7 +224,7 @@ Partial Public Class ucMaster
                                 Return
                             End If
                             Dim deviceType As clsDeviceType
-                            deviceType = DCtg_BL.get_DeviceType(DeviceNode.Name, True)
+                            deviceType = DCtg_BL.DeviceType(DeviceNode.Name, True)
                             ' A device whose communication profile does not match the port physics
                             ' does not get the Copy effect.
                             If Not IOLM.MasterType.CheckConnectivity(IOLM.IOL_Master_Port_byRow(ht.RowIndex).Physics, deviceType.IOLCommNetProfile) Then Return
@@ -279,7 +279,7 @@ Partial Public Class ucMaster
                         IOLM.IOL_Master_Port_byRow(ht.RowIndex).DSstate = CI.eDSState.IDLE_1_1
                     End If
                     Cursor = Cursors.WaitCursor
-                    Dim deviceType As clsDeviceType = DCtg_BL.get_DeviceType(DeviceNode.Name, False)
+                    Dim deviceType As clsDeviceType = DCtg_BL.DeviceType(DeviceNode.Name, False)
                     Dim gGrid As ucCatalog_clsNodeKey = New ucCatalog_clsNodeKey
                     ' The variant index must be stored before the device is built. The constructor
                     ' receives it, and ProductId below indexes the variant collection with it.

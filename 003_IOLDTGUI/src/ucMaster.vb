@@ -13,7 +13,7 @@ Partial Public Class ucMaster
     Public IOLM As IOLDT_M.Master_Interface
     Private doNothing As Boolean = False
     ''' <summary>The actual user-role</summary>
-    Private vUserRole As Device_Interface.eUserRole
+    Private vUserRole As IOLDT_D.Device_Interface.eUserRole
     ''' <summary>The actual language</summary>
     Private vLanguage As String
     Private vIODDLanguage As String

@@ -22,8 +22,14 @@ Public MustInherit Class CI_LLI
         Public NameOfStation As String = ""
         Public UniqueDeviceIdentifier As String = ""
         Public SerialNumber As String = ""
-        Public RevisionFirmware As String = ""
-        Public RevisionIOLStack As String = ""
+        ''' <summary>Firmware revision.</summary>
+        Public Version As String = ""
+        Public IOStackRevision As String = ""
+        Public ProductName As String = ""
+        ''' <summary>USB masters: their port and device identifier.</summary>
+        Public COMPort As String = ""
+        Public USB_DeviceId As String = ""
+        Public MasterConfigStatus As Byte = 0
         Public FW_OutOfDate As eOutOfDate = eOutOfDate.Unknown
         ''' <summary>The master answered the discovery but gave no further information.</summary>
         Public noMasterInfo As Boolean = False

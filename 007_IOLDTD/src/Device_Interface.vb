@@ -80,7 +80,7 @@ Public MustInherit Class Device_Interface
     Public MustOverride ReadOnly Property DCI() As Device_Comm_Interface
     Public MustOverride ReadOnly Property DeviceType() As clsDeviceType
     Public MustOverride ReadOnly Property GenericDevice() As clsGenericDevice
-    Public MustOverride ReadOnly Property Language() As String
+    Public MustOverride Property Language() As String
     Public MustOverride Property ActivePDIndex() As Integer
     Public MustOverride Property MenuCollapseStates() As clsMenuCollapseStates
     Public MustOverride Property PDAccess() As ePDAccess

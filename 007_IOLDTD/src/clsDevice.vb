@@ -11,7 +11,7 @@ Public Class clsDevice
     Private ReadOnly VariantIndex As Integer
     Private ReadOnly vDCI As Device_Comm_Interface
     Private ReadOnly UserRole As eUserRole
-    Private ReadOnly vLanguage As String
+    Private vLanguage As String
     Private ReadOnly vMyMaster As clsMyMaster
     Private ReadOnly vStdEventCollection As clsDeviceType.clsEvent()
     Private ReadOnly StdErrorCollection As clsDeviceType.clsErrorType()
@@ -66,10 +66,13 @@ Public Class clsDevice
         End Get
     End Property
 
-    Public Overrides ReadOnly Property Language() As String
+    Public Overrides Property Language() As String
         Get
             Return vLanguage
         End Get
+        Set(ByVal value As String)
+            vLanguage = value
+        End Set
     End Property
 
     ''' <summary>

@@ -82,6 +82,18 @@ Public MustInherit Class Master_Interface
         Public NbOfInputData As Integer = 0
         Public NbOfOutputData As Integer = 0
         Public ValueSIOOut As Boolean = False
+        ''' <summary>Wireless ports: the paired device's unique ID and its slot address.</summary>
+        Public UniqueId As UInteger = 0
+        Public SA As Byte = 0
+        ''' <summary>Serial number the master reports for the device on the port.</summary>
+        Public SerialNumber As String = ""
+
+        Public ReadOnly Property DeviceDescription() As String
+            Get
+                If IsNothing(Device) OrElse IsNothing(Device.DeviceType) Then Return ""
+                Return Device.VariantDescription
+            End Get
+        End Property
 
         ''' <summary>
         ''' The device's name: its variant, the generic name of an unknown device, else "".

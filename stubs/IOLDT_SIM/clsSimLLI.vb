@@ -30,8 +30,8 @@ Public Class clsSimLLI
                            Dim l As List(Of clsMasterDiscoveryGet) = List.MasterDiscoveryGet.ToList
                            l.Add(New clsMasterDiscoveryGet With {.VendorID = M.VendorID, .DeviceID = M.DeviceID, .IPAddress = M.IPAddress,
                                .SubnetMask = M.SubnetMask, .MACAddress = M.MACAddress, .NameOfStation = M.NameOfStation,
-                               .UniqueDeviceIdentifier = M.MACAddress, .SerialNumber = M.SerialNumber, .RevisionFirmware = M.RevisionFirmware,
-                               .RevisionIOLStack = M.RevisionIOLStack, .FW_OutOfDate = eOutOfDate.False})
+                               .UniqueDeviceIdentifier = M.MACAddress, .SerialNumber = M.SerialNumber, .Version = M.RevisionFirmware,
+                               .IOStackRevision = M.RevisionIOLStack, .MasterConfigStatus = M.ConfigState, .FW_OutOfDate = eOutOfDate.False})
                            List.MasterDiscoveryGet = l.ToArray
                        Next
                    End SyncLock

@@ -9,6 +9,7 @@ Public Class TestIODD
     Private Shared ReadOnly V101 As String = Data("Simtek-TS10-20240101-IODD1.0.1.xml")
 
     Friend Shared Function Data(ByVal Name As String) As String
+        If Name.EndsWith("-IOLM1.3.xml") Then Return IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, Name)
         Return IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", Name)
     End Function
 

@@ -25,7 +25,7 @@ Public Class TestMasterCatalog
         Dim Ctg As clsMasterCatalog = NewCatalog()
         Dim UI As CatalogUIInterface = Ctg
         Assert.Equal(clsErr.Code.UpdateRequired, UI.ImportDeviceTypes(IO.Path.GetDirectoryName(TestIODD.Data(SIM4)), CatalogUIInterface.eRange.Selected, SIM4))
-        Assert.Equal(clsErr.Code.XMLContentError, UI.ImportDeviceTypes(IO.Path.GetDirectoryName(TestIODD.Data(SIM4)), CatalogUIInterface.eRange.FromFile, "Simtek-TS10-20240101-IODD1.0.1.xml"))
+        Assert.Equal(clsErr.Code.XMLContentError, UI.ImportDeviceTypes(IO.Path.GetDirectoryName(TestIODD.Data("x.xml")), CatalogUIInterface.eRange.FromFile, "Simtek-TS10-20240101-IODD1.0.1.xml"))
         Dim Key As String = "M_0"
         Dim Info = UI.GetCatalogInfoDeviceType(Key)
         Assert.Equal("", Key)

@@ -109,7 +109,7 @@ Public Module modCommon
     Function GetFile(ByVal FileWithPath As String) As String
         Dim ix As Integer = Len(FileWithPath)
         While ix >= 1
-            If Mid(FileWithPath, ix, 1) = "\" Then Exit While
+            If Mid(FileWithPath, ix, 1) = "\" Or Mid(FileWithPath, ix, 1) = "/" Then Exit While
             ix -= 1
         End While
         GetFile = Mid(FileWithPath, ix + 1)
@@ -117,7 +117,7 @@ Public Module modCommon
     Function GetFileWOE(ByVal FileWithPath As String) As String
         Dim ix As Integer = Len(FileWithPath)
         While ix >= 1
-            If Mid(FileWithPath, ix, 1) = "\" Then Exit While
+            If Mid(FileWithPath, ix, 1) = "\" Or Mid(FileWithPath, ix, 1) = "/" Then Exit While
             ix -= 1
         End While
         GetFileWOE = Mid(FileWithPath, ix + 1, Len(FileWithPath) - ix - 4)
@@ -131,14 +131,14 @@ Public Module modCommon
     '---------------------------------------------------------------------------------------------------------------
     Function GetPath(ByVal fileName As String) As String
         If IsNothing(fileName) Then Return ""
-        While Right(fileName, 1) <> "\"
+        While Right(fileName, 1) <> "\" And Right(fileName, 1) <> "/"
             fileName = Left(fileName, Len(fileName) - 1)
         End While
         Return Left(fileName, Len(fileName) - 1)
     End Function
     Function GetPathWithSlash(ByVal path As String) As String
-        If InStr(path, "\") = 0 Then Return ""
-        While Right(path, 1) <> "\"
+        If InStr(path, "\") = 0 And InStr(path, "/") = 0 Then Return ""
+        While Right(path, 1) <> "\" And Right(path, 1) <> "/"
             path = Left(path, Len(path) - 1)
         End While
         path = Left(path, Len(path) - 1)

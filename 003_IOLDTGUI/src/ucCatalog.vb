@@ -28,6 +28,8 @@ Partial Public Class ucCatalog
         vUIInfo = New ucCatalog_clsUIInfo(vMCtg_UI, vDCtg_UI)
         vUIInfo.ReadCatalogUIInfoFromXML(TVCatalog, XML_CatalogUIInfo)
         ReloadCatalog()
+        ' The saved expansion can only be applied to the tree that ReloadCatalog has built.
+        vUIInfo.ReadCatalogUIInfoFromXML(TVCatalog, XML_CatalogUIInfo)
         ' Reset after the initial build so that loading does not count as a user edit.
         Edited = False
         Texts.SetLanguage(Me)
@@ -219,7 +221,7 @@ Partial Public Class ucCatalog
             d = DeleteDTAndSubs(n, prj)
             'When a master has been deleted we need to check that no device type is selected, 
             'because below this master some device types remain
-            If InStr(n.Name, "D_") > 0 Or InStr(n.Name, "M_") > 0 Then d = False
+            If InStr(n.Name, "D_") = 1 Or InStr(n.Name, "M_") = 1 Then d = False
         Loop While d
         vUIInfo.RestoreExpantion(TVCatalog)
         Windows.Forms.Cursor.Current = Cursors.Default

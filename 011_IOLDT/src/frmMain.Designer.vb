@@ -17,6 +17,8 @@ Partial Class frmMain
 
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Me.ModalWatch = New System.Windows.Forms.Timer(Me.components)
         Me.SplitMain = New System.Windows.Forms.SplitContainer()
         Me.SplitLeft = New System.Windows.Forms.SplitContainer()
         Me.UcCatalog1 = New IOLDT_GUI.ucCatalog()
@@ -89,6 +91,10 @@ Partial Class frmMain
         Me.TPDevice.Text = ""
         Me.TPDevice.UseVisualStyleBackColor = True
         '
+        'ModalWatch
+        '
+        Me.ModalWatch.Interval = 200
+        '
         'frmMain
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
@@ -115,4 +121,5 @@ Partial Class frmMain
     Friend WithEvents TC As System.Windows.Forms.TabControl
     Friend WithEvents TPMaster As System.Windows.Forms.TabPage
     Friend WithEvents TPDevice As System.Windows.Forms.TabPage
+    Friend WithEvents ModalWatch As System.Windows.Forms.Timer
 End Class

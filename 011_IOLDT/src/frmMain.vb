@@ -44,6 +44,18 @@ Public Class frmMain
         Ini.Write_Ini()
     End Sub
 
+    ' Mono leaves the main window disabled when a modal dialog ends by Hide instead of Close; once
+    ' no modal dialog is shown any more, the window is enabled again.
+    Private Sub frmMain_EnabledChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.EnabledChanged
+        If Not Me.Enabled Then ModalWatch.Start()
+    End Sub
+
+    Private Sub ModalWatch_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles ModalWatch.Tick
+        If Application.OpenForms.Cast(Of Form).Any(Function(f) f.Visible AndAlso f.Modal) Then Return
+        ModalWatch.Stop()
+        Me.Enabled = True
+    End Sub
+
 #Region "Katalog"
     Private Sub UcCatalog1_ImportRequired(ByVal DevType As ucCatalog_clsNodeKey.eDeviceType) Handles UcCatalog1.ImportRequired
         UcCatalog1.ExecuteImport(DevType)

@@ -23,10 +23,15 @@ Public Class clsSimLLI
 
     Public Overrides Sub LLI_MasterDiscoveryGetReq(ByVal IPAddress As String, ByRef df As clsMasterDiscoveryList, ByVal Callback As dlg_MasterDiscoveryGet)
         Dim List As clsMasterDiscoveryList = df
+        ' The local USB bus has no simulated master; it answers at once.
+        If USB Then
+            If Not IsNothing(Callback) Then Callback(List)
+            Return
+        End If
         Answer(Sub()
                    SyncLock clsSimulation.Lock
                        For Each M In clsSimulation.Masters
-                           If USB Or Not (IPAddress = "255.255.255.255" Or IPAddress = M.IPAddress) Then Continue For
+                           If Not (IPAddress = "255.255.255.255" Or IPAddress = M.IPAddress) Then Continue For
                            Dim l As List(Of clsMasterDiscoveryGet) = List.MasterDiscoveryGet.ToList
                            l.Add(New clsMasterDiscoveryGet With {.VendorID = M.VendorID, .DeviceID = M.DeviceID, .IPAddress = M.IPAddress,
                                .SubnetMask = M.SubnetMask, .MACAddress = M.MACAddress, .NameOfStation = M.NameOfStation,

@@ -246,7 +246,7 @@ Public Class ucStructuredTable
 
                         Case eValueType.enumeration
                             Dim ComboBox_Wert As DataGridViewComboBoxCell
-                            DGV.Rows(r).Cells("Value") = New DataGridViewComboBoxCell
+                            SetValueCell(DGV.Rows(r), New DataGridViewComboBoxCell)
                             ComboBox_Wert = DGV.Rows(r).Cells("Value")
                             ComboBox_Wert.DisplayStyle = DataGridViewComboBoxDisplayStyle.DropDownButton
                             ComboBox_Wert.FlatStyle = FlatStyle.Flat
@@ -279,7 +279,7 @@ Public Class ucStructuredTable
                             End If
 
                         Case eValueType.button
-                            DGV.Rows(r).Cells("Value") = New DataGridViewButtonCell
+                            SetValueCell(DGV.Rows(r), New DataGridViewButtonCell)
                             Dim Button_Wert As DataGridViewButtonCell
                             Button_Wert = DGV.Rows(r).Cells("Value")
                             Dim st As clsSimpleDatatype = D.DeviceType.ProfileBody.DeviceFunction.GetSimpleDataType(actualrow.Value.varType, actualrow.Value.index, actualrow.Value.subindex)
@@ -362,6 +362,13 @@ Public Class ucStructuredTable
         End If
         Return Mid("                                                ", 1, TabFactor * Level) & Sign & Name
     End Function
+
+    ' Mono inserts a cell set into a row instead of replacing the old one, which shifts the cells
+    ' after it; the cell pushed aside is removed.
+    Private Sub SetValueCell(ByVal Row As DataGridViewRow, ByVal Cell As DataGridViewCell)
+        Row.Cells("Value") = Cell
+        If Row.Cells.Count > DGV.Columns.Count Then Row.Cells.RemoveAt(Cell.ColumnIndex + 1)
+    End Sub
 
     Private Function GetTab(ByVal Level As Integer) As String
         Return Mid("                                                ", 1, TabFactor * Level)

@@ -13,10 +13,7 @@ Public MustInherit Class CI
         noerr = 0
         NotConnected = 1
         Timeout = 2
-        ''' <summary>The device answered with an IO-Link error code (see IOL_ErrorCode).</summary>
-        IOLError = 3
-        PortError = 4
-        ParameterError = 5
+        PortError = 3
     End Enum
 
     ''' <summary>

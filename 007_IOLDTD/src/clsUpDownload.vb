@@ -31,14 +31,14 @@ Public Class clsUpDownload
         End Get
     End Property
 
-    ''' <summary>Reads index/subindex; the IO-Link error code is 0 on success, &amp;HFFFF without an answer.</summary>
+    ''' <summary>Reads index/subindex; the IO-Link error code is 0 on success, &amp;HFFFF when the master gives no answer.</summary>
     Public Function Read(ByVal Index As Integer, ByVal Subindex As Integer, ByRef Data() As Byte) As UShort
         Dim Done As New Threading.ManualResetEvent(False)
         Dim Result() As Byte = Nothing
         Dim Code As UShort = &HFFFFUS
         DCI.IOL_ReadReq(Index, Subindex, Sub(p As UInt32, i As Integer, s As Integer, ByRef d() As Byte, ByRef ec As UShort, ByRef e As CI.eError)
                                              Result = d
-                                             Code = If(e = CI.eError.NoError, 0US, If(ec <> 0, ec, &HFFFFUS))
+                                             Code = If(e = CI.eError.NoError, ec, &HFFFFUS)
                                              Done.Set()
                                          End Sub)
         Done.WaitOne(Timeout)
@@ -50,7 +50,7 @@ Public Class clsUpDownload
         Dim Done As New Threading.ManualResetEvent(False)
         Dim Code As UShort = &HFFFFUS
         DCI.IOL_WriteReq(Index, Subindex, Data, Sub(p As UInt32, i As Integer, s As Integer, ByRef ec As UShort, ByRef e As CI.eError)
-                                                    Code = If(e = CI.eError.NoError, 0US, If(ec <> 0, ec, &HFFFFUS))
+                                                    Code = If(e = CI.eError.NoError, ec, &HFFFFUS)
                                                     Done.Set()
                                                 End Sub)
         Done.WaitOne(Timeout)

@@ -1,7 +1,7 @@
 '---------------------------------------------------------------------------------------------------------------
 ' Stand-in for a master vendor's communication driver (stubs/IOLDT_SIM): one tool connection to a simulated
 ' master. Requests are served in order on the driver's worker thread; ISDU values come from each device's store,
-' so what is written is read back.
+' so what is written is read back. A device's ISDU error comes with eError.NoError and its IO-Link error code.
 '---------------------------------------------------------------------------------------------------------------
 Imports System.Collections.Concurrent
 Imports IOLDT_CI
@@ -150,7 +150,6 @@ Public Class clsSimCI
                                                           ErrorCode = IndexNotAvailable
                                                       End If
                                                   End Sub)
-                 If err = eError.NoError And ErrorCode <> 0 Then err = eError.IOLError
                  If Not IsNothing(Callback) Then Callback(Port, Index, Subindex, Data, ErrorCode, err)
              End Sub)
     End Sub
@@ -173,7 +172,6 @@ Public Class clsSimCI
                                                       End If
                                                       P.Device.Store(Index & "." & Subindex) = CType(Data.Clone, Byte())
                                                   End Sub)
-                 If err = eError.NoError And ErrorCode <> 0 Then err = eError.IOLError
                  If Not IsNothing(Callback) Then Callback(Port, Index, Subindex, ErrorCode, err)
                  If UploadRequest Then
                      SendEvent(Port, New clsEvent With {.EventCode = &HFF91, .Type = eEventType.Notification, .Mode = eEventMode.single_shot,

@@ -56,6 +56,23 @@ Public Class frmMain
         Me.Enabled = True
     End Sub
 
+    ' Mono's DataGridView does not open a column's context menu on a right click; the views' grids
+    ' get it here.
+    Private Sub AddColumnMenus(ByVal Parent As Control)
+        If IsNothing(Type.GetType("Mono.Runtime")) Then Return
+        For Each G As DataGridView In FindGrids(Parent)
+            AddHandler G.CellMouseClick, Sub(sender As Object, e As DataGridViewCellMouseEventArgs)
+                                             If e.Button <> MouseButtons.Right Or e.ColumnIndex < 0 Or e.RowIndex < 0 Then Return
+                                             Dim Menu As ContextMenuStrip = G.Columns(e.ColumnIndex).ContextMenuStrip
+                                             If Not IsNothing(Menu) AndAlso Menu.Enabled Then Menu.Show(G, G.PointToClient(Control.MousePosition))
+                                         End Sub
+        Next
+    End Sub
+
+    Private Function FindGrids(ByVal Parent As Control) As IEnumerable(Of DataGridView)
+        Return Parent.Controls.Cast(Of Control).SelectMany(Function(c) If(TypeOf c Is DataGridView, {CType(c, DataGridView)}, FindGrids(c)))
+    End Function
+
 #Region "Katalog"
     Private Sub UcCatalog1_ImportRequired(ByVal DevType As ucCatalog_clsNodeKey.eDeviceType) Handles UcCatalog1.ImportRequired
         UcCatalog1.ExecuteImport(DevType)
@@ -143,6 +160,7 @@ Public Class frmMain
             CloseViews()
             MasterView = New ucMaster With {.Dock = DockStyle.Fill}
             TPMaster.Controls.Add(MasterView)
+            AddColumnMenus(MasterView)
             MasterView.Open(M, MCtg, DCtg, AddressOf Device_GUI_Open, AddressOf Device_GUI_Show, AddressOf Device_GUI_Close, AddressOf GUI_Changed,
                             AddressOf ImportIODD, False, UserRole, Language, Language, Project)
         Else

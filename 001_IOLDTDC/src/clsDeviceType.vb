@@ -392,7 +392,7 @@ Public Class clsDeviceType
     ''' <summary>
     ''' Bit length of a simple type as it stands in the octet stream.
     ''' </summary>
-    Private Shared Function BitLengthOf(ByVal s As clsSimpleDatatype) As Integer
+    Public Shared Function BitLengthOf(ByVal s As clsSimpleDatatype) As Integer
         Select Case s.SimpleDataTypeT
             Case eSimpleDataTypeT.BooleanT : Return 1
             Case eSimpleDataTypeT.Float32T : Return 32

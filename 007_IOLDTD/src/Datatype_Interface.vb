@@ -53,13 +53,7 @@ Public Class clsIOLDatatype
 
     Public Overrides ReadOnly Property BitLength() As Integer
         Get
-            Select Case T.SimpleDataTypeT
-                Case eSimpleDataTypeT.BooleanT : Return 1
-                Case eSimpleDataTypeT.Float32T : Return 32
-                Case eSimpleDataTypeT.TimeT, eSimpleDataTypeT.TimeSpanT : Return 64
-                Case eSimpleDataTypeT.StringT, eSimpleDataTypeT.OctetStringT : Return T.fixedLength * 8
-                Case Else : Return T.bitLength
-            End Select
+            Return clsDeviceType.BitLengthOf(T)
         End Get
     End Property
 

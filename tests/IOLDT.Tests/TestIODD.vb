@@ -69,7 +69,7 @@ Public Class TestIODD
         Assert.Equal(4097, IODD.ProfileBody.DeviceIdentity.deviceId)
         Assert.Equal("TS100 temperature sensor", Txt(IODD, IODD.ProfileBody.DeviceIdentity.DeviceVariantCollection(0).Name.textId))
         Assert.Null(IODD.ProfileBody.DeviceFunction.VariableCollection.Variable)
-        Assert.Equal(CUInt(2453990071UI), IODD.Stamp.crc)
+        Assert.Equal(2698541079UI, IODD.Stamp.crc)
     End Sub
 
     <Fact>

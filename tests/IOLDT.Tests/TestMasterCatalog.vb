@@ -39,7 +39,7 @@ Public Class TestMasterCatalog
         Assert.Null(Ctg.GetMasterType(1000, 1))
         Assert.Equal(eFBCommNetProfile.PROFINET_IO, MT.FieldbusInterface.type)
         Assert.Equal(clsMasterType.eMasterToolCommunicationType.IOLCall, MT.FieldbusInterface.MasterToolCommunication.type)
-        Assert.Equal("V1", MT.FieldbusInterface.MasterToolCommunication.revision)
+        Assert.Equal("V2", MT.FieldbusInterface.MasterToolCommunication.revision)
         ' a new catalog reads its folder
         Assert.Equal("SIM-4 IO-Link Master", New clsMasterCatalog().GetMasterType("M_0").GetDeviceName)
 

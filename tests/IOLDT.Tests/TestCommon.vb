@@ -49,6 +49,9 @@ Public Class TestCommon
         Assert.Equal(New Byte() {7, 0}, GetByteStringInput("7 x", eFormat.dec))
         Assert.Equal("b.xml", GetFile("C:\a\b.xml"))
         Assert.Equal("C:\a", GetPath("C:\a\b.xml"))
+        ' paths as Mono's file dialogs give them
+        Assert.Equal("b.xml", GetFile("/tmp/a/b.xml"))
+        Assert.Equal("/tmp/a", GetPath("/tmp/a/b.xml"))
         Assert.Equal("ID_Simtek_Automation_1", StrToName("Simtek Automation-1"))
     End Sub
 End Class

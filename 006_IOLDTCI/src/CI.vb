@@ -148,9 +148,6 @@ Public MustInherit Class CI
 
     Public Enum eEventInstance
         Unknown = 0
-        PL = 1
-        DL = 2
-        AL = 3
         Application = 4
     End Enum
 
@@ -170,16 +167,13 @@ Public MustInherit Class CI
     ''' </summary>
     Public Enum eMCS As Byte
         WORKZERO = 0
-        PLCConnected = 1
         NotInitialized = 2
         InitializationInProgress = 4
         ToolConnected = 8
-        PLCRejected = 16
     End Enum
 
     Public Enum eCommand
         IOL_CMD_DEVICEOPERATE = 1
-        IOL_CMD_DEVICEPREOPERATE = 2
     End Enum
 #End Region
 

@@ -12,12 +12,10 @@ Public Class clsMasterGoOnline
     Public Delegate Sub dlg_MCS(ByRef MCS As Byte)
 
     Private ReadOnly IOLM As Master_Interface
-    Private ReadOnly Msg As dlg_msg
     Private ReadOnly SetCursor As dlg_SetCursor
 
     Public Sub New(ByVal IOLM As Master_Interface, ByVal Msg As dlg_msg, ByVal SetCursor As dlg_SetCursor)
         Me.IOLM = IOLM
-        Me.Msg = Msg
         Me.SetCursor = SetCursor
     End Sub
 

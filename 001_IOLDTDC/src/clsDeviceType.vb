@@ -86,9 +86,7 @@ Public Class clsDeviceType
         Public Description As String = ""
         Public accessRights As clsIODD.eAccessRights = clsIODD.eAccessRights.none
         Public defaultValue As String = ""
-        Public dynamic As Boolean = False
         Public modifiesOtherVariables As Boolean = False
-        Public excludedFromDataStorage As Boolean = False
         Public IsCondition As Boolean = False
         Public Datatype As New clsDatatype
     End Class
@@ -164,8 +162,6 @@ Public Class clsDeviceType
 
     Public Class clsEvent
         Public code As UInteger = 0
-        Public type As String = ""
-        Public mode As String = ""
         Public Name As String = ""
         Public Description As String = ""
     End Class
@@ -242,7 +238,6 @@ Public Class clsDeviceType
         Public Name As String = ""
         Public Description As String = ""
         Public deviceSymbol As Image = Nothing
-        Public deviceIcon As Image = Nothing
     End Class
 
     Public Class clsDeviceIdentity
@@ -252,8 +247,6 @@ Public Class clsDeviceType
         Public VendorText As String = ""
         Public VendorUrl As String = ""
         Public VendorLogo As Image = Nothing
-        Public DeviceFamily As String = ""
-        Public DeviceName As String = ""
         Public DeviceVariantCollection() As clsDeviceVariant = {}
     End Class
 
@@ -270,7 +263,6 @@ Public Class clsDeviceType
 
     Public Class clsConnection
         Public ProductRef() As String = {}
-        Public ConnectionTypeT As clsIODD.eConnectionTypeT = clsIODD.eConnectionTypeT.none
         Public ConnectionSymbolImg As Image = Nothing
         Public Description As String = ""
         Public Wire1, Wire2, Wire3, Wire4, Wire5, Wire6, Wire7, Wire8, Wire9 As New clsWire
@@ -280,7 +272,6 @@ Public Class clsDeviceType
         Public bitrate As String = ""
         Public minCycleTime As String = ""
         Public sioSupported As Boolean = False
-        Public mSequenceCapability As Byte = 0
         Public Connection() As clsConnection = {}
     End Class
 
@@ -289,7 +280,6 @@ Public Class clsDeviceType
     End Class
 
     Public Class clsCommNetworkProfile
-        Public iolinkRevision As IOLDT_IODI.iIODI.eIOLRevision
         Public TransportLayer As New clsTransportLayer
     End Class
 
@@ -305,7 +295,6 @@ Public Class clsDeviceType
     Public CommNetworkProfile As New clsCommNetworkProfile
     Public DocumentInfo As clsIODD.s_DocumentInfo
     Public IOLCommNetProfile As clsIOLCommNetProfile
-    Public Features As clsIODD.s_Features
     Public UsedIODD As String = ""
     Public DeviceGUI As clsDeviceGUI = Nothing
 
@@ -327,7 +316,6 @@ Public Class clsDeviceType
         Me.UsedIODD = UsedIODD
         IOLCommNetProfile = IODD.IOLCommNetProfile
         DocumentInfo = IODD.DocumentInfo
-        Features = IODD.ProfileBody.DeviceFunction.Features
         ReadIdentity()
         ReadFunction()
         ReadCommNetworkProfile()
@@ -354,13 +342,11 @@ Public Class clsDeviceType
             ProfileBody.DeviceIdentity.VendorText = Txt(.VendorText)
             ProfileBody.DeviceIdentity.VendorUrl = Txt(.VendorUrl)
             ProfileBody.DeviceIdentity.VendorLogo = .VendorLogoImg
-            ProfileBody.DeviceIdentity.DeviceFamily = Txt(.DeviceFamily)
-            ProfileBody.DeviceIdentity.DeviceName = Txt(.DeviceName)
             Dim vs As New List(Of clsDeviceVariant)
             If Not IsNothing(.DeviceVariantCollection) Then
                 For Each v In .DeviceVariantCollection
                     vs.Add(New clsDeviceVariant With {.productId = v.productId, .Name = Txt(v.Name), .Description = Txt(v.Description),
-                                                      .deviceSymbol = v.deviceSymbolImg, .deviceIcon = v.deviceIconImg})
+                                                      .deviceSymbol = v.deviceSymbolImg})
                 Next
             End If
             ProfileBody.DeviceIdentity.DeviceVariantCollection = vs.ToArray
@@ -454,8 +440,8 @@ Public Class clsDeviceType
 
     Private Function MakeVariable(ByVal Source As clsIODD, ByVal v As clsIODD.s_Variable) As clsVariable
         Return New clsVariable With {.id = v.id, .index = v.index, .Name = Txt(v.Name, Source), .Description = Txt(v.Description, Source),
-            .accessRights = v.accessRights, .defaultValue = v.defaultValue, .dynamic = v.dynamic, .modifiesOtherVariables = v.modifiesOtherVariables,
-            .excludedFromDataStorage = v.excludedFromDataStorage, .IsCondition = v._IsCondition, .Datatype = MakeDatatype(Source, v.Datatype, v.DatatypeRef)}
+            .accessRights = v.accessRights, .defaultValue = v.defaultValue, .modifiesOtherVariables = v.modifiesOtherVariables,
+            .IsCondition = v._IsCondition, .Datatype = MakeDatatype(Source, v.Datatype, v.DatatypeRef)}
     End Function
 
     ''' <summary>
@@ -467,7 +453,6 @@ Public Class clsDeviceType
             If sv.id = r.id Then
                 Dim v As clsVariable = MakeVariable(Std, sv)
                 If r.defaultValue <> "" Then v.defaultValue = r.defaultValue
-                v.excludedFromDataStorage = v.excludedFromDataStorage Or r.excludedFromDataStorage
                 v.IsCondition = r._IsCondition
                 Dim s As clsSimpleDatatype = v.Datatype.SimpleDataType
                 If Not IsNothing(r.StdSingleValueRef) AndAlso Not IsNothing(s.SingleValue) Then
@@ -544,7 +529,7 @@ Public Class clsDeviceType
 
         Dim evs As New List(Of clsEvent)
         If Not IsNothing(F.EventCollection._Event) Then
-            evs.AddRange(F.EventCollection._Event.Select(Function(e) New clsEvent With {.code = e.code, .type = e.type, .mode = e.mode,
+            evs.AddRange(F.EventCollection._Event.Select(Function(e) New clsEvent With {.code = e.code,
                                                                                         .Name = Txt(e.Name), .Description = Txt(e.Description)}))
         End If
         If Not IsNothing(F.EventCollection.StdEventRef) Then
@@ -570,15 +555,13 @@ Public Class clsDeviceType
     End Function
 
     Private Sub ReadCommNetworkProfile()
-        CommNetworkProfile.iolinkRevision = IODD.CommNetworkProfile.iolinkRevision
         With IODD.CommNetworkProfile.TransportLayers.PhysicalLayer
             CommNetworkProfile.TransportLayer.PhysicalLayer.bitrate = .baudrate
             CommNetworkProfile.TransportLayer.PhysicalLayer.minCycleTime = .minCycleTime
             CommNetworkProfile.TransportLayer.PhysicalLayer.sioSupported = .sioSupported
-            CommNetworkProfile.TransportLayer.PhysicalLayer.mSequenceCapability = .mSequenceCapability
             If Not IsNothing(.Connection) Then
                 CommNetworkProfile.TransportLayer.PhysicalLayer.Connection = .Connection.Select(Function(c) New clsConnection With {
-                    .ProductRef = If(c.ProductRef, {}), .ConnectionTypeT = c.ConnectionTypeT, .ConnectionSymbolImg = c.ConnectionSymbolImg,
+                    .ProductRef = If(c.ProductRef, {}), .ConnectionSymbolImg = c.ConnectionSymbolImg,
                     .Description = Txt(c.Description), .Wire1 = MakeWire(c.Wire1), .Wire2 = MakeWire(c.Wire2), .Wire3 = MakeWire(c.Wire3),
                     .Wire4 = MakeWire(c.Wire4), .Wire5 = MakeWire(c.Wire5), .Wire6 = MakeWire(c.Wire6), .Wire7 = MakeWire(c.Wire7),
                     .Wire8 = MakeWire(c.Wire8), .Wire9 = MakeWire(c.Wire9)}).ToArray
@@ -607,7 +590,7 @@ Public Class clsDeviceType
     ''' </summary>
     Public Shared Function StdEventCollection(ByVal Std As clsIODD, ByVal Language As clsText.e_Language) As clsEvent()
         If IsNothing(Std) OrElse IsNothing(Std.ProfileBody.DeviceFunction.EventCollection._Event) Then Return {}
-        Return Std.ProfileBody.DeviceFunction.EventCollection._Event.Select(Function(e) New clsEvent With {.code = e.code, .type = e.type, .mode = e.mode,
+        Return Std.ProfileBody.DeviceFunction.EventCollection._Event.Select(Function(e) New clsEvent With {.code = e.code,
             .Name = xLib.GetInternationalText(e.Name.textId, Language, Std.ExternalTextCollection),
             .Description = xLib.GetInternationalText(e.Description.textId, Language, Std.ExternalTextCollection)}).ToArray
     End Function

@@ -323,7 +323,10 @@ Public Class clsDeviceType
 
 #Region "Aufbau"
     Private Function Txt(ByVal t As clsIODD.s_TextRef, Optional ByVal Source As clsIODD = Nothing) As String
-        If IsNothing(Source) Then Source = IODD
+        Return Text(If(Source, IODD), t, Language)
+    End Function
+
+    Private Shared Function Text(ByVal Source As clsIODD, ByVal t As clsIODD.s_TextRef, ByVal Language As clsText.e_Language) As String
         If t.textId = "" OrElse IsNothing(Source.ExternalTextCollection.Language) Then Return ""
         Return xLib.GetInternationalText(t.textId, Language, Source.ExternalTextCollection)
     End Function
@@ -527,25 +530,15 @@ Public Class clsDeviceType
             DF.UserInterface.SpecialistRoleMenuSet = MakeMenuSet(.SpecialistRoleMenuSet)
         End With
 
-        Dim evs As New List(Of clsEvent)
-        If Not IsNothing(F.EventCollection._Event) Then
-            evs.AddRange(F.EventCollection._Event.Select(Function(e) New clsEvent With {.code = e.code,
-                                                                                        .Name = Txt(e.Name), .Description = Txt(e.Description)}))
-        End If
+        Dim evs As New List(Of clsEvent)(StdEventCollection(IODD, Language))
         If Not IsNothing(F.EventCollection.StdEventRef) Then
-            Dim StdEvents As clsEvent() = StdEventCollection(Std, Language)
-            evs.AddRange(StdEvents.Where(Function(e) F.EventCollection.StdEventRef.Any(Function(r) r.code = e.code)))
+            evs.AddRange(StdEventCollection(Std, Language).Where(Function(e) F.EventCollection.StdEventRef.Any(Function(r) r.code = e.code)))
         End If
         DF.EventCollection = evs.ToArray
 
-        Dim ets As New List(Of clsErrorType)
-        If Not IsNothing(F.ErrorTypeCollection.ErrorType) Then
-            ets.AddRange(F.ErrorTypeCollection.ErrorType.Select(Function(e) New clsErrorType With {.additionalCode = e.additionalCode,
-                                                                                                   .Name = Txt(e.Name), .Description = Txt(e.Description)}))
-        End If
+        Dim ets As New List(Of clsErrorType)(StdErrorCollection(IODD, Language))
         If Not IsNothing(F.ErrorTypeCollection.StdErrorTypeRef) Then
-            Dim StdErrors As clsErrorType() = StdErrorCollection(Std, Language)
-            ets.AddRange(StdErrors.Where(Function(e) F.ErrorTypeCollection.StdErrorTypeRef.Any(Function(r) r.additionalCode = e.additionalCode)))
+            ets.AddRange(StdErrorCollection(Std, Language).Where(Function(e) F.ErrorTypeCollection.StdErrorTypeRef.Any(Function(r) r.additionalCode = e.additionalCode)))
         End If
         DF.ErrorTypeCollection = ets.ToArray
     End Sub
@@ -586,22 +579,20 @@ Public Class clsDeviceType
     End Function
 
     ''' <summary>
-    ''' The standard events with their texts.
+    ''' The events that Source (the standard definitions or an IODD) defines, with their texts.
     ''' </summary>
-    Public Shared Function StdEventCollection(ByVal Std As clsIODD, ByVal Language As clsText.e_Language) As clsEvent()
-        If IsNothing(Std) OrElse IsNothing(Std.ProfileBody.DeviceFunction.EventCollection._Event) Then Return {}
-        Return Std.ProfileBody.DeviceFunction.EventCollection._Event.Select(Function(e) New clsEvent With {.code = e.code,
-            .Name = xLib.GetInternationalText(e.Name.textId, Language, Std.ExternalTextCollection),
-            .Description = xLib.GetInternationalText(e.Description.textId, Language, Std.ExternalTextCollection)}).ToArray
+    Public Shared Function StdEventCollection(ByVal Source As clsIODD, ByVal Language As clsText.e_Language) As clsEvent()
+        If IsNothing(Source) OrElse IsNothing(Source.ProfileBody.DeviceFunction.EventCollection._Event) Then Return {}
+        Return Source.ProfileBody.DeviceFunction.EventCollection._Event.Select(Function(e) New clsEvent With {.code = e.code,
+            .Name = Text(Source, e.Name, Language), .Description = Text(Source, e.Description, Language)}).ToArray
     End Function
 
     ''' <summary>
-    ''' The standard error types with their texts.
+    ''' The error types that Source (the standard definitions or an IODD) defines, with their texts.
     ''' </summary>
-    Public Shared Function StdErrorCollection(ByVal Std As clsIODD, ByVal Language As clsText.e_Language) As clsErrorType()
-        If IsNothing(Std) OrElse IsNothing(Std.ProfileBody.DeviceFunction.ErrorTypeCollection.ErrorType) Then Return {}
-        Return Std.ProfileBody.DeviceFunction.ErrorTypeCollection.ErrorType.Select(Function(e) New clsErrorType With {.additionalCode = e.additionalCode,
-            .Name = xLib.GetInternationalText(e.Name.textId, Language, Std.ExternalTextCollection),
-            .Description = xLib.GetInternationalText(e.Description.textId, Language, Std.ExternalTextCollection)}).ToArray
+    Public Shared Function StdErrorCollection(ByVal Source As clsIODD, ByVal Language As clsText.e_Language) As clsErrorType()
+        If IsNothing(Source) OrElse IsNothing(Source.ProfileBody.DeviceFunction.ErrorTypeCollection.ErrorType) Then Return {}
+        Return Source.ProfileBody.DeviceFunction.ErrorTypeCollection.ErrorType.Select(Function(e) New clsErrorType With {.additionalCode = e.additionalCode,
+            .Name = Text(Source, e.Name, Language), .Description = Text(Source, e.Description, Language)}).ToArray
     End Function
 End Class

@@ -55,32 +55,12 @@ Public Class clsDeviceCatalog
     End Function
 
     ''' <summary>
-    ''' The IODD files in Path: the file DDFile, the folder, or the folder and its subfolders.
-    ''' </summary>
-    Private Function GetIODDFiles(ByVal Path As String, ByVal Range As CatalogUIInterface.eRange, ByVal DDFile As String) As List(Of String)
-        Dim Files As New List(Of String)
-        If Range = CatalogUIInterface.eRange.FromFile Then
-            Files.Add(Path & "\" & DDFile)
-            Return Files
-        End If
-        For Each f In My.Computer.FileSystem.GetFiles(Path, FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
-            Files.Add(Path & "\" & IO.Path.GetFileName(f))
-        Next
-        If Range = CatalogUIInterface.eRange.FromDirAndSubDir Then
-            For Each d In My.Computer.FileSystem.GetDirectories(Path)
-                Files.AddRange(GetIODDFiles(Path & "\" & IO.Path.GetFileName(d), Range, ""))
-            Next
-        End If
-        Return Files
-    End Function
-
-    ''' <summary>
     ''' Reads each IODD in full (stamp CRC included) and copies it with the images it names into the
     ''' catalog. A file of the same name is replaced and keeps its key. Returns the first error, else NoError.
     ''' </summary>
     Public Function ImportDeviceTypes(ByVal Path As String, ByVal Range As CatalogUIInterface.eRange, Optional ByVal DDFile As String = "") As clsErr.Code Implements CatalogUIInterface.ImportDeviceTypes
         Dim Result As clsErr.Code = clsErr.Code.NoError
-        For Each File In GetIODDFiles(Path, Range, DDFile)
+        For Each File In CatalogFiles(Path, Range, DDFile, "*.xml")
             Dim d As New clsDeviceT
             Dim Code As clsErr.Code = d.IODD.ReadIODD(File, True)
             If Code <> clsErr.Code.NoError Then

@@ -59,6 +59,27 @@ Public Module modCommon
     End Property
 
     '---------------------------------------------------------------------------------------------------------------
+    ' CatalogFiles: die Dateien eines Katalog-Imports: die Datei DDFile in Path, oder die Dateien nach Pattern im
+    ' Ordner (und seinen Unterordnern), jeweils als Path & "\" & Name
+    '---------------------------------------------------------------------------------------------------------------
+    Public Function CatalogFiles(ByVal Path As String, ByVal Range As CatalogUIInterface.eRange, ByVal DDFile As String, ByVal Pattern As String) As List(Of String)
+        Dim Files As New List(Of String)
+        If Range = CatalogUIInterface.eRange.FromFile Then
+            Files.Add(Path & "\" & DDFile)
+            Return Files
+        End If
+        For Each f In My.Computer.FileSystem.GetFiles(Path, FileIO.SearchOption.SearchTopLevelOnly, Pattern)
+            Files.Add(Path & "\" & IO.Path.GetFileName(f))
+        Next
+        If Range = CatalogUIInterface.eRange.FromDirAndSubDir Then
+            For Each d In My.Computer.FileSystem.GetDirectories(Path)
+                Files.AddRange(CatalogFiles(Path & "\" & IO.Path.GetFileName(d), Range, "", Pattern))
+            Next
+        End If
+        Return Files
+    End Function
+
+    '---------------------------------------------------------------------------------------------------------------
     ' UnzipTo: entpackt ein ZIP-Archiv in einen Ordner, vorhandene Dateien werden überschrieben
     '---------------------------------------------------------------------------------------------------------------
     Public Sub UnzipTo(ByVal ZipFile As String, ByVal Folder As String)

@@ -44,26 +44,15 @@ Public Class clsMasterCatalog
     ''' description, UpdateRequired when the TCI registration must follow, else NoError.
     ''' </summary>
     Public Function ImportDeviceTypes(ByVal Path As String, ByVal Range As CatalogUIInterface.eRange, Optional ByVal DDFile As String = "") As clsErr.Code Implements CatalogUIInterface.ImportDeviceTypes
-        Dim Files As New List(Of String)
-        If Range = CatalogUIInterface.eRange.FromFile Then
-            Files.Add(Path & "\" & DDFile)
-        Else
-            Files.AddRange(My.Computer.FileSystem.GetFiles(Path, FileIO.SearchOption.SearchTopLevelOnly, FilePattern).Select(Function(f) Path & "\" & IO.Path.GetFileName(f)))
-            If Range = CatalogUIInterface.eRange.FromDirAndSubDir Then
-                For Each d In My.Computer.FileSystem.GetDirectories(Path)
-                    Dim Code As clsErr.Code = ImportDeviceTypes(Path & "\" & IO.Path.GetFileName(d), Range)
-                    If Code <> clsErr.Code.NoError Then Return Code
-                Next
-            End If
-        End If
         Dim Result As clsErr.Code = clsErr.Code.NoError
-        For Each File In Files
+        For Each File In CatalogFiles(Path, Range, DDFile, FilePattern)
             If Not My.Computer.FileSystem.FileExists(File) Then Return clsErr.Code.FileNotFound
             Dim MT As clsMasterType = clsMasterType.Read(File)
             If IsNothing(MT) Then Return clsErr.Code.XMLContentError
             My.Computer.FileSystem.CopyFile(File, vPathToMasters & "\" & MT.FileName, True)
+            Dim Description As String = My.Computer.FileSystem.ReadAllText(File)
             For Each Image In {"vendorLogo", "devicePicture", "logo"}
-                Dim m = Text.RegularExpressions.Regex.Match(My.Computer.FileSystem.ReadAllText(File), Image & "=""([^""]+)""")
+                Dim m = Text.RegularExpressions.Regex.Match(Description, Image & "=""([^""]+)""")
                 If m.Success AndAlso My.Computer.FileSystem.FileExists(GetPathWithSlash(File) & m.Groups(1).Value) Then
                     My.Computer.FileSystem.CopyFile(GetPathWithSlash(File) & m.Groups(1).Value, vPathToMasters & "\" & m.Groups(1).Value, True)
                 End If

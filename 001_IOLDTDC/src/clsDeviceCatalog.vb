@@ -127,8 +127,12 @@ Public Class clsDeviceCatalog
     Public Overrides Function DeviceType(ByVal catalogKey As String, ByVal QuickScan As Boolean) As clsDeviceType
         Dim d As clsDeviceT = Entry(catalogKey)
         If IsNothing(d) Then Return Nothing
-        Dim IODD As New clsIODD
-        If IODD.ReadIODD(vPathToDevices & "\" & FileName(d), Not QuickScan) <> clsErr.Code.NoError Then Return Nothing
+        ' The catalog holds each type as quick-scanned from its folder; only a full read goes to the file.
+        Dim IODD As clsIODD = d.IODD
+        If Not QuickScan Then
+            IODD = New clsIODD
+            If IODD.ReadIODD(vPathToDevices & "\" & FileName(d), True) <> clsErr.Code.NoError Then Return Nothing
+        End If
         Return New clsDeviceType(IODD, FileName(d), Std, Units, IODDLanguage)
     End Function
 

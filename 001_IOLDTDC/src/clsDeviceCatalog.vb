@@ -5,7 +5,7 @@ Imports IOLDT_C.modCommon
 ' Gerätekatalog: die importierten IODD-Dateien und ihre Bilder im Ordner vPathToDevices
 '
 ' Schlüssel "D_n" (n = Eintrag, beim Start nach Dateiname geordnet), Varianten "D_n_v". Ein gelöschter Eintrag
-' behält seine Nummer bis zum nächsten Start, damit die Schlüssel der übrigen gleich bleiben.
+' fällt heraus; die folgenden rücken nach, so dass der Katalog ohne Lücke bis zum letzten gelesen wird.
 '---------------------------------------------------------------------------------------------------------------
 Public Class clsDeviceCatalog
     Inherits DeviceCatalogBLInterface
@@ -88,7 +88,7 @@ Public Class clsDeviceCatalog
     Public Function DeleteDeviceType(ByVal Key As String) As Boolean Implements CatalogUIInterface.DeleteDeviceType
         Dim d As clsDeviceT = Entry(Key)
         If IsNothing(d) Then Return False
-        Devices(Devices.IndexOf(d)) = Nothing
+        Devices.Remove(d)
         For Each f In d.IODD.AssociatedFiles
             Dim Used As Boolean = Devices.Any(Function(x) Not IsNothing(x) AndAlso x.IODD.AssociatedFiles.Any(Function(a) a.Name = f.Name))
             If Not Used AndAlso My.Computer.FileSystem.FileExists(vPathToDevices & "\" & f.Name) Then
@@ -99,8 +99,7 @@ Public Class clsDeviceCatalog
     End Function
 
     ''' <summary>
-    ''' Catalog info of NextKey ("D_n"), Nothing for a deleted entry; NextKey becomes the following
-    ''' key, "" after the last.
+    ''' Catalog info of NextKey ("D_n"); NextKey becomes the following key, "" after the last.
     ''' </summary>
     Public Function GetCatalogInfoDeviceType(ByRef NextKey As String) As CatalogUIInterface.clsCatalogInfo Implements CatalogUIInterface.GetCatalogInfoDeviceType
         Dim d As clsDeviceT = Entry(NextKey)

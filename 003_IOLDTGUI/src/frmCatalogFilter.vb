@@ -188,7 +188,9 @@ Public Class frmCatalogFilter
         Else
             vUIInfo.SortByFieldbus = True
         End If
+        DoNothing = True
         cbDefault.Checked = vUIInfo.CheckDefault()
+        DoNothing = False
     End Sub
 
     '/////////////////////////////////////////////////////////////////////////////////////////////////////
@@ -231,7 +233,9 @@ Public Class frmCatalogFilter
     Private Sub chkShowAllSupportedMasters_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkShowAllSupportedMasters.CheckedChanged
         If DoNothing Then Exit Sub
         vUIInfo.ShowAllSupportedMasters = chkShowAllSupportedMasters.Checked
+        DoNothing = True
         cbDefault.Checked = vUIInfo.CheckDefault()
+        DoNothing = False
     End Sub
 
     Private Sub cbIODDRevision_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbIODDRevision.SelectedIndexChanged

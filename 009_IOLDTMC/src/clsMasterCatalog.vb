@@ -5,6 +5,7 @@ Imports IOLDT_C.modCommNetProfile
 '---------------------------------------------------------------------------------------------------------------
 ' Masterkatalog: die importierten Master-Beschreibungsdateien (*-IOLM1.3.xml) und ihre Bilder im Ordner
 ' vPathToMasters; Schlüssel "M_n" (n = Eintrag, beim Start nach Dateiname geordnet), der einzigen Variante "M_n_0".
+' Ein gelöschter Eintrag fällt heraus; die folgenden rücken nach.
 '---------------------------------------------------------------------------------------------------------------
 Public Class clsMasterCatalog
     Inherits MasterCatalogBLInterface
@@ -70,7 +71,7 @@ Public Class clsMasterCatalog
     Public Function DeleteDeviceType(ByVal Key As String) As Boolean Implements CatalogUIInterface.DeleteDeviceType
         Dim MT As clsMasterType = Entry(Key)
         If IsNothing(MT) Then Return False
-        Masters(Masters.IndexOf(MT)) = Nothing
+        Masters.Remove(MT)
         If My.Computer.FileSystem.FileExists(vPathToMasters & "\" & MT.FileName) Then My.Computer.FileSystem.DeleteFile(vPathToMasters & "\" & MT.FileName)
         Return TCIUpdate(MT)
     End Function

@@ -44,11 +44,11 @@ Public Class TestDeviceCatalog
 
         Dim ix As Integer = Found.IndexOf(TS100)
         Assert.True(Ctg.DeleteDeviceType("D_" & ix & "_0"))
-        Assert.False(Ctg.DeleteDeviceType("D_" & ix))
         Assert.False(IO.File.Exists(IO.Path.Combine(vPathToDevices, V11)))
         Assert.False(IO.File.Exists(IO.Path.Combine(vPathToDevices, "Simtek-TS100-pic.png")))
-        Key = "D_" & ix
-        Assert.Null(Ctg.GetCatalogInfoDeviceType(Key))
+        Key = "D_0"
+        Assert.Equal("TS10", Ctg.GetCatalogInfoDeviceType(Key).DeviceName)
+        Assert.Equal("", Key)
         ' a new catalog reads the folder again
         Key = "D_0"
         Assert.Equal("TS10", New clsDeviceCatalog().GetCatalogInfoDeviceType(Key).DeviceName)

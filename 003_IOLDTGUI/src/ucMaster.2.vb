@@ -21,6 +21,9 @@ Partial Public Class ucMaster
         vIODDLanguage = IODDLanguage
         vProject = Project
         vFixedConfiguration = FixedConfiguration
+        ' The driver's callbacks test the hidden tb_DS_State for InvokeRequired, which Mono answers
+        ' with False while the control has no handle.
+        Dim DSStateHandle As IntPtr = tb_DS_State.Handle
 
         IOLM = pIOLM
         MCtg_BL = pMCtg_BL

@@ -447,11 +447,10 @@ Partial Public Class ucMaster
                     tb_CPDL_O.Text = .NbOfOutputData.ToString
                     If Not IsNothing(.Device) Then
                         If Not IsNothing(.Device.DeviceType) Then
-                            ' Converts the first process-data entry from bits to bytes with (bits
-                            ' + 1) \ 8. For example, 16 bits gives 17 \ 8 = 2, and 8 bits gives 9
-                            ' \ 8 = 1.
-                            tb_DPDL_I.Text = ((.Device.DeviceType.ProfileBody.DeviceFunction.ProcessDataCollection(0).ProcessDataIn.bitLength + 1) \ 8).ToString
-                            tb_DPDL_O.Text = ((.Device.DeviceType.ProfileBody.DeviceFunction.ProcessDataCollection(0).ProcessDataOut.bitLength + 1) \ 8).ToString
+                            ' Converts the first process-data entry from bits to bytes, rounded up
+                            ' with (bits + 7) \ 8. For example, 16 bits gives 2 and 12 bits gives 2.
+                            tb_DPDL_I.Text = ((.Device.DeviceType.ProfileBody.DeviceFunction.ProcessDataCollection(0).ProcessDataIn.bitLength + 7) \ 8).ToString
+                            tb_DPDL_O.Text = ((.Device.DeviceType.ProfileBody.DeviceFunction.ProcessDataCollection(0).ProcessDataOut.bitLength + 7) \ 8).ToString
                         Else
                             tb_DPDL_I.Text = .NbOfInputData.ToString
                             tb_DPDL_O.Text = .NbOfOutputData.ToString

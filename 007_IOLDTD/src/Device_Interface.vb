@@ -51,7 +51,8 @@ Public MustInherit Class Device_Interface
     End Class
 
     ''' <summary>
-    ''' A device known only by its identity (no device description in the catalog).
+    ''' A device known only by its identity (no device description in the catalog); its name carries the
+    ''' "unknown" marker by which the master view offers Import IODD.
     ''' </summary>
     Public Class clsGenericDevice
         Public vendorId As Integer = 0
@@ -60,7 +61,7 @@ Public MustInherit Class Device_Interface
         Public productId As String = ""
 
         Public Function GetGenericName() As String
-            Dim Name As String = "VendorID 0x" & IOLDT_C.modCommon.HEX4(CULng(vendorId)) & " DeviceID 0x" & IOLDT_C.modCommon.HEX6(deviceId)
+            Dim Name As String = IOLDT_C.modCommon.msg("Unknown", "unknown") & ": VendorID 0x" & IOLDT_C.modCommon.HEX4(CULng(vendorId)) & " DeviceID 0x" & IOLDT_C.modCommon.HEX6(deviceId)
             If productId <> "" Then Name &= " (" & productId & ")"
             Return Name
         End Function

@@ -44,14 +44,17 @@ Public Class frmMain
         Ini.Write_Ini()
     End Sub
 
-    ' Mono leaves the main window disabled when a modal dialog ends by Hide instead of Close; once
-    ' no modal dialog is shown any more, the window is enabled again.
+    ' Mono leaves the window behind a modal dialog disabled when the dialog ends by Hide instead of
+    ' Close; once no modal dialog in front of it is shown any more, that window (the main window or
+    ' the dialog that opened the hidden one) is enabled again.
     Private Sub frmMain_EnabledChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.EnabledChanged
         If Not Me.Enabled Then ModalWatch.Start()
     End Sub
 
     Private Sub ModalWatch_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles ModalWatch.Tick
-        If Application.OpenForms.Cast(Of Form).Any(Function(f) f.Visible AndAlso f.Modal) Then Return
+        Dim Dialogs = Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Modal).ToList
+        If Dialogs.Any(Function(f) f.Enabled) Then Return
+        If Dialogs.Count > 0 Then Dialogs.Last.Enabled = True : Return
         ModalWatch.Stop()
         Me.Enabled = True
     End Sub

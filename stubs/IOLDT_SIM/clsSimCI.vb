@@ -200,8 +200,9 @@ Public Class clsSimCI
                              If Inputs And P.DeviceUp Then
                                  d.data = CType(P.Device.PDIn.Clone, Byte())
                                  d.PDvalid = True
-                             ElseIf Inputs And P.Mode = eConfiguredMode.SIO_INPUT Then
-                                 d.data = {If(P.DI, CByte(1), CByte(0))}
+                             ElseIf Inputs And Not P.IOLink And P.Mode <> eConfiguredMode.NC Then
+                                 ' an SIO port's pin: the input, or the output's value on an output
+                                 d.data = {If(If(P.Mode = eConfiguredMode.SIO_OUTPUT, P.PDOut.FirstOrDefault() > 0, P.DI), CByte(1), CByte(0))}
                                  d.PDvalid = True
                              ElseIf Not Inputs Then
                                  d.data = CType(P.PDOut.Clone, Byte())

@@ -103,6 +103,9 @@ Public Class clsSimulation
     Public Const SettingsFile As String = "IOLDT_SIM.xml"
     Private Shared vMasters As List(Of clsSimMaster) = Nothing
     Friend Shared ReadOnly Lock As New Object
+    Private Shared Watch As Threading.Timer = Nothing
+    Private Shared WatchedFile As String = ""
+    Private Shared WatchedText As String = ""
 
     Private Shared Function Bytes(ByVal Hex As String) As Byte()
         Return Enumerable.Range(0, Hex.Length \ 2).Select(Function(i) Convert.ToByte(Hex.Substring(2 * i, 2), 16)).ToArray
@@ -127,7 +130,10 @@ Public Class clsSimulation
     Public Shared Sub Load(ByVal File As String)
         SyncLock Lock
             vMasters = New List(Of clsSimMaster)
+            WatchedFile = File
+            If IsNothing(Watch) Then Watch = New Threading.Timer(AddressOf Recheck, Nothing, 500, 500)
             If Not My.Computer.FileSystem.FileExists(File) Then Return
+            WatchedText = IO.File.ReadAllText(File)
             For Each m In XDocument.Load(File).Root.Elements("Master")
                 Dim SM As New clsSimMaster With {.VendorID = CInt(Attr(m, "vendorId")), .DeviceID = CInt(Attr(m, "deviceId")), .IPAddress = Attr(m, "ip"),
                     .SubnetMask = Attr(m, "mask"), .MACAddress = Attr(m, "mac"), .NameOfStation = Attr(m, "station"), .SerialNumber = Attr(m, "serial"),
@@ -138,7 +144,8 @@ Public Class clsSimulation
                     If Not IsNothing(d) Then
                         SP.Device = New clsSimDevice With {.VendorID = CInt(Attr(d, "vendorId")), .DeviceID = CInt(Attr(d, "deviceId")),
                             .RevisionID = CByte(Attr(d, "revision", "17")), .MinCycleTime = CByte(Attr(d, "minCycleTime", "0")),
-                            .PDInLength = CInt(Attr(d, "pdIn", "0")), .PDOutLength = CInt(Attr(d, "pdOut", "0")), .PDIn = Bytes(Attr(d, "pdInValue"))}
+                            .PDInLength = CInt(Attr(d, "pdIn", "0")), .PDOutLength = CInt(Attr(d, "pdOut", "0")), .PDIn = Bytes(Attr(d, "pdInValue")),
+                            .Connected = Attr(d, "connected") <> "false"}
                         SP.Device.Store("21.0") = Text.Encoding.ASCII.GetBytes(Attr(d, "serial"))
                         For Each v In d.Elements("Parameter")
                             SP.Device.Store(Attr(v, "index") & ".0") = If(IsNothing(v.Attribute("text")), Bytes(Attr(v, "value")), Text.Encoding.UTF8.GetBytes(Attr(v, "text")))
@@ -150,6 +157,30 @@ Public Class clsSimulation
                 Next
                 vMasters.Add(SM)
             Next
+        End SyncLock
+    End Sub
+
+    ''' <summary>
+    ''' The settings file changed while the program runs: each device whose connected attribute
+    ''' ("false" or not) differs from its state is pulled out of its port or plugged back in.
+    ''' </summary>
+    Private Shared Sub Recheck(ByVal State As Object)
+        SyncLock Lock
+            Try
+                If Not My.Computer.FileSystem.FileExists(WatchedFile) OrElse IO.File.ReadAllText(WatchedFile) = WatchedText Then Return
+                WatchedText = IO.File.ReadAllText(WatchedFile)
+                For Each m In XDocument.Parse(WatchedText).Root.Elements("Master")
+                    Dim SM As clsSimMaster = vMasters.FirstOrDefault(Function(x) x.IPAddress = Attr(m, "ip"))
+                    Dim Ports = m.Elements("Port").ToList
+                    For i As Integer = 0 To If(IsNothing(SM), 0, Math.Min(Ports.Count, SM.Ports.Count)) - 1
+                        Dim d As XElement = Ports(i).Element("Device")
+                        If Not IsNothing(d) Then SetDeviceConnected(SM, i, Attr(d, "connected") <> "false")
+                    Next
+                Next
+            Catch ex As Xml.XmlException
+                ' a file still being written: read again at its next change
+                WatchedText = ""
+            End Try
         End SyncLock
     End Sub
 

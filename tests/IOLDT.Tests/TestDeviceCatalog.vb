@@ -19,6 +19,13 @@ Public Class TestDeviceCatalog
         Return New clsDeviceCatalog
     End Function
 
+    ' The IODD text with its stamp crc computed anew (clsCRC's rule: the crc over the file without its value).
+    Friend Shared Function Restamp(ByVal IODD As String) As String
+        IODD = Text.RegularExpressions.Regex.Replace(IODD, "crc=""\d*""", "crc=""""")
+        Dim Bytes() As Byte = New Text.UTF8Encoding(False).GetBytes(IODD)
+        Return IODD.Replace("crc=""""", "crc=""" & New clsCRC().CRC32(Bytes, 0, Bytes.Length) & """")
+    End Function
+
     <Fact>
     Public Sub ImportWalkAndDelete()
         Dim Source As String = Nothing

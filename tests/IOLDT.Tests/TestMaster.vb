@@ -184,7 +184,7 @@ Public Class TestMaster
                                                  End Sub, Function() Master_Interface.eTakeOver.Cancel, Sub(ByRef D As Device_Interface) Closed.Add(D),
                                                  Device_Interface.eUserRole.Specialist, "en", DCtg)
         Assert.True(Done.WaitOne(10000))
-        Assert.Equal("VendorID 0x03E8 DeviceID 0x00004D", Found(0).DeviceName)
+        Assert.Equal("unknown: VendorID 0x03E8 DeviceID 0x00004D", Found(0).DeviceName)
         Assert.Equal("TS100 temperature sensor", M.IOL_Master_Port(0).DeviceName)
     End Sub
 End Class

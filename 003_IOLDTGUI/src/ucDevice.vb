@@ -58,15 +58,14 @@ Public Class ucDevice
         UcGeneric1.open(pD, pUserRole)
 
         If Not IsNothing(pD.DeviceType) Then
-            'Set Active PD Index
-            D.ActivePDIndex = GetActivePDIndex()
-
             UcCommon1.open(pD)
 
 
             Dim vRoleMenuSet As clsDeviceType.clsRoleMenuSet
             'set ProcessData
             If Not IsNothing(D.DeviceType.ProfileBody.DeviceFunction.ProcessDataCollection) Then
+                'Set Active PD Index
+                D.ActivePDIndex = GetActivePDIndex()
                 ucST_PD.open(pD, True, AddressOf ConditionChanged, AddressOf CollapseStateChanged, AddressOf CheckChangedValues)
                 ucST_PD_open()
                 ucST_PD.PutCollapsedRows(D.MenuCollapseStates.ProcessData)

@@ -51,8 +51,17 @@ Public Class clsDeviceCom
         MCI.IOL_SetCommandReq(PortId, Command, Parameter, Callback)
     End Sub
 
+    ''' <summary>The port's state changed; an open view of the device hears it.</summary>
+    Public Event StateChanged(ByVal CommState As CI.eDeviceConnected)
+
+    ''' <summary>
+    ''' Stores the port's state. The master view tells each device Connected when it goes online;
+    ''' a wrong device that the master reported for the port stays one.
+    ''' </summary>
     Public Overrides Sub CommStateChanged(ByVal CommState As CI.eDeviceConnected)
+        If CommState = CI.eDeviceConnected.Connected And Port.DeviceConnected = CI.eDeviceConnected.ConnectedWrongDevice Then CommState = Port.DeviceConnected
         Port.DeviceConnected = CommState
+        RaiseEvent StateChanged(CommState)
     End Sub
 
     Public Overrides Sub AssignNewCommRef(ByVal CommRef As String)

@@ -53,7 +53,8 @@ Public Class clsMasterGoOnline
         For i As Integer = 0 To IOLM.GetNbOfPorts - 1
             Dim P As Master_Interface.clsIOL_Master_Port = IOLM.IOL_Master_Port(i)
             Dim Done As New Threading.ManualResetEvent(False)
-            IOLM.MCI.IOL_SetModeReq(CUInt(i), New CI.clsPortMode With {.PortMode = P.PortMode, .PortModeDetails = P.PortModeDetails},
+            IOLM.MCI.IOL_SetModeReq(CUInt(i), New CI.clsPortMode With {.PortMode = P.PortMode, .PortModeDetails = P.PortModeDetails,
+                                                                       .VendorID = P.ConfiguredVendorID, .DeviceID = P.ConfiguredDeviceID},
                                     Sub(port As UInt32, ByRef e As CI.eError) Done.Set())
             Done.WaitOne(IOLDT_D.clsUpDownload.Timeout)
             Done.Reset()

@@ -19,6 +19,9 @@ Partial Class frmMain
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container()
         Me.ModalWatch = New System.Windows.Forms.Timer(Me.components)
+        Me.MS = New System.Windows.Forms.MenuStrip()
+        Me.cbUserRole = New System.Windows.Forms.ToolStripComboBox()
+        Me.cbLanguage = New System.Windows.Forms.ToolStripComboBox()
         Me.SplitMain = New System.Windows.Forms.SplitContainer()
         Me.SplitLeft = New System.Windows.Forms.SplitContainer()
         Me.UcCatalog1 = New IOLDT_GUI.ucCatalog()
@@ -95,12 +98,23 @@ Partial Class frmMain
         '
         Me.ModalWatch.Interval = 200
         '
+        'MS: user role and language
+        '
+        Me.MS.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.cbUserRole, Me.cbLanguage})
+        Me.MS.Name = "MS"
+        Me.cbUserRole.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cbUserRole.Name = "cbUserRole"
+        Me.cbLanguage.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cbLanguage.Name = "cbLanguage"
+        '
         'frmMain
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(1280, 800)
         Me.Controls.Add(Me.SplitMain)
+        Me.Controls.Add(Me.MS)
+        Me.MainMenuStrip = Me.MS
         Me.Name = "frmMain"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "IOLDT"
@@ -122,4 +136,7 @@ Partial Class frmMain
     Friend WithEvents TPMaster As System.Windows.Forms.TabPage
     Friend WithEvents TPDevice As System.Windows.Forms.TabPage
     Friend WithEvents ModalWatch As System.Windows.Forms.Timer
+    Friend WithEvents MS As System.Windows.Forms.MenuStrip
+    Friend WithEvents cbUserRole As System.Windows.Forms.ToolStripComboBox
+    Friend WithEvents cbLanguage As System.Windows.Forms.ToolStripComboBox
 End Class

@@ -36,7 +36,29 @@ Public Class frmMain
         Ini.CatalogUIInfoWriter = Sub(W) UcCatalog1.GetXMLFromCatalogUIInfo(W)
         UcTopology1.InitializeTopology(Project, AddressOf ChangeMaster, AddressOf ChangeDevice, AddressOf Selected, LLI_UDP, LLI_USB, Nothing, MCtg, DCtg, False)
         UcTopology1.ShowTopology()
+        cbUserRole.Items.AddRange([Enum].GetNames(GetType(Device_Interface.eUserRole)))
+        cbUserRole.SelectedItem = UserRole.ToString
+        cbLanguage.Items.AddRange([Enum].GetNames(GetType(clsText.e_Language)))
+        cbLanguage.SelectedItem = Language
+    End Sub
+
+    ''' <summary>
+    ''' The user role and the language chosen in the menu: the main window's texts, the master view and
+    ''' the open device view follow them; the device view is opened anew, so that its menus are those of
+    ''' the role.
+    ''' </summary>
+    Private Sub RoleOrLanguage_Changed(ByVal sender As Object, ByVal e As EventArgs) Handles cbUserRole.SelectedIndexChanged, cbLanguage.SelectedIndexChanged
+        If cbUserRole.SelectedIndex < 0 Or cbLanguage.SelectedIndex < 0 Then Return
+        UserRole = [Enum].Parse(GetType(Device_Interface.eUserRole), cbUserRole.Text)
+        Texts.Language = [Enum].Parse(GetType(clsText.e_Language), cbLanguage.Text)
+        Language = Texts.Language.ToString
         Texts.SetLanguage(Me)
+        If Not IsNothing(MasterView) Then MasterView.reOpen(Language, UserRole)
+        If Not IsNothing(DeviceView) Then
+            DeviceView.ChangeLanguageOrUserRole(Language, Language, UserRole)
+            Dim D As Device_Interface = ViewedDevice
+            Device_GUI_Open(D, UserRole)
+        End If
     End Sub
 
     Private Sub frmMain_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles Me.FormClosing
@@ -194,7 +216,8 @@ Public Class frmMain
         TPDevice.Controls.Add(DeviceView)
         ViewedDevice = D
         DeviceView.open(D, Role, Language, Language, AddressOf GUI_Changed)
-        If Not IsNothing(D.DCI) Then DeviceView.CommStateChanged(D.DCI.IOL_GetCommState())
+        If Not IsNothing(D.DCI) Then DeviceCommStateChanged(D.DCI.IOL_GetCommState())
+        If TypeOf D.DCI Is clsDeviceCom Then AddHandler CType(D.DCI, clsDeviceCom).StateChanged, AddressOf DeviceCommStateChanged
         TPDevice.Text = D.VariantName
     End Sub
 
@@ -206,8 +229,20 @@ Public Class frmMain
         If Not IsNothing(D) AndAlso D Is ViewedDevice Then CloseDevice(D)
     End Sub
 
+    ''' <summary>
+    ''' The port of the viewed device changed its state (on the driver's thread): the device view
+    ''' hears it and marks a wrong device.
+    ''' </summary>
+    Private Sub DeviceCommStateChanged(ByVal CommState As CI.eDeviceConnected)
+        If InvokeRequired Then BeginInvoke(New Action(Of CI.eDeviceConnected)(AddressOf DeviceCommStateChanged), CommState) : Return
+        If IsNothing(DeviceView) Then Return
+        DeviceView.CommStateChanged(CommState)
+        DeviceView.SetWrongDevice(CommState = CI.eDeviceConnected.ConnectedWrongDevice)
+    End Sub
+
     Private Sub CloseDevice(ByVal D As Device_Interface)
         If IsNothing(DeviceView) Then Return
+        If TypeOf D.DCI Is clsDeviceCom Then RemoveHandler CType(D.DCI, clsDeviceCom).StateChanged, AddressOf DeviceCommStateChanged
         D.MenuCollapseStates = DeviceView.GetMenuCollapseStates()
         DeviceView.Deactivate()
         TPDevice.Controls.Remove(DeviceView)

@@ -110,6 +110,9 @@ Public Class clsSimCI
                                                       PM.PortModeDetails = P.ModeDetails
                                                       If P.DeviceUp Then
                                                           PM.DeviceConnected = eDeviceConnected.Connected
+                                                          If P.ConfiguredDeviceID <> 0 And (P.ConfiguredVendorID <> P.Device.VendorID Or P.ConfiguredDeviceID <> P.Device.DeviceID) Then
+                                                              PM.DeviceConnected = eDeviceConnected.ConnectedWrongDevice
+                                                          End If
                                                           PM.VendorID = P.Device.VendorID
                                                           PM.DeviceID = P.Device.DeviceID
                                                           PM.RevisionID = P.Device.RevisionID
@@ -127,6 +130,8 @@ Public Class clsSimCI
                  Dim err As eError = OnPort(Port, Sub(P)
                                                       P.Mode = PortMode.PortMode
                                                       P.ModeDetails = PortMode.PortModeDetails
+                                                      P.ConfiguredVendorID = PortMode.VendorID
+                                                      P.ConfiguredDeviceID = PortMode.DeviceID
                                                   End Sub)
                  If Not IsNothing(Callback) Then Callback(Port, err)
              End Sub)

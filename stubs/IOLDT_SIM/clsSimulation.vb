@@ -60,6 +60,9 @@ End Class
 Public Class clsSimPort
     Public Mode As IOLDT_CI.CI.eConfiguredMode = IOLDT_CI.CI.eConfiguredMode.NC
     Public ModeDetails As Byte = 0
+    ''' <summary>The device that the tool configured for the port (0: any).</summary>
+    Public ConfiguredVendorID As Integer = 0
+    Public ConfiguredDeviceID As Integer = 0
     Public Device As clsSimDevice = Nothing
     Public DI As Boolean = False
     Public PDOut() As Byte = {}

@@ -499,8 +499,8 @@ Public Class ucIODD
             MkDir(PathUserData & "\Temp")
         End If
         ' The checker reads from disk. sIODD follows RTB only as of the last Timer2 tick after an
-        ' edit.
-        My.Computer.FileSystem.WriteAllText(vIODD, sIODD, False)
+        ' edit; an unedited text is the file as read, which keeps its bytes (line ends, encoding).
+        If sIODD <> sIODDlast.Replace(vbCrLf, vbLf) Then My.Computer.FileSystem.WriteAllText(vIODD, sIODD, False)
         SplitContainer1.Panel2Collapsed = False
         Checker.Activate()
         Checker.Check(vIODD)

@@ -8,6 +8,10 @@ Imports System.IO
 ''' without a JSON parser.
 ''' </summary>
 Public Class clsIOLWebDatabase
+    ''' <summary>
+    ''' The service's address: appSettings "IODDfinder" of the program's config, else its own address.
+    ''' </summary>
+    Public Shared ServiceAddress As String = If(System.Configuration.ConfigurationManager.AppSettings("IODDfinder"), "https://ioddfinder.io-link.com/api/")
 
     Public Enum eIODDStatus
         APPROVED
@@ -52,7 +56,7 @@ Public Class clsIOLWebDatabase
 
             'Start Download File
             If IOL11 Or IOL10 Then
-                Dim DownloadAdress As String = "https://ioddfinder.io-link.com/api/ioddarchive?vendorId=" & VID.ToString
+                Dim DownloadAdress As String = ServiceAddress & "ioddarchive?vendorId=" & VID.ToString
                 DownloadAdress &= "&deviceId=" & DID.ToString
                 DownloadAdress &= SearchIOLRev(IOL10, IOL11)
                 Dim wReq As System.Net.HttpWebRequest = HttpWebRequest.Create(DownloadAdress)
@@ -117,7 +121,7 @@ Public Class clsIOLWebDatabase
         dev = New clsWEBDevice() {}
         ' Only the first page of up to 5000 records is requested. vendorId is always sent, and
         ' deviceId is added only for DID > 0.
-        Dim WEBrequest As String = "https://ioddfinder.io-link.com/api/drivers?size=5000&page=0&vendorId=" & VID.ToString
+        Dim WEBrequest As String = ServiceAddress & "drivers?size=5000&page=0&vendorId=" & VID.ToString
         If DID > 0 Then WEBrequest &= "&deviceId=" & DID.ToString
         WEBrequest &= sRID
         Dim REST_Request As System.Net.WebRequest = HttpWebRequest.Create(WEBrequest)

@@ -48,6 +48,8 @@ Public Class ucIODD
         ' Dieser Aufruf ist für den Windows Form-Designer erforderlich.
         InitializeComponent()
         RTB.SelectionTabs = {20, 40, 60, 80, 100, 120, 140, 160, 180, 200}
+        ' Mono sizes a search box that is created on a hidden tab to nothing; it keeps its designed width.
+        TS_Search_TB.TextBox.MinimumSize = New Size(TS_Search_TB.Width, 0)
         ' The checker output pane stays hidden until TS_Check opens it.
         SplitContainer1.Panel2Collapsed = True
 

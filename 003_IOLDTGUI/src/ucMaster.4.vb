@@ -446,7 +446,7 @@ Partial Public Class ucMaster
                     tb_CPDL_I.Text = .NbOfInputData.ToString
                     tb_CPDL_O.Text = .NbOfOutputData.ToString
                     If Not IsNothing(.Device) Then
-                        If Not IsNothing(.Device.DeviceType) Then
+                        If Not IsNothing(.Device.DeviceType) AndAlso Not IsNothing(.Device.DeviceType.ProfileBody.DeviceFunction.ProcessDataCollection) Then
                             ' Converts the first process-data entry from bits to bytes, rounded up
                             ' with (bits + 7) \ 8. For example, 16 bits gives 2 and 12 bits gives 2.
                             tb_DPDL_I.Text = ((.Device.DeviceType.ProfileBody.DeviceFunction.ProcessDataCollection(0).ProcessDataIn.bitLength + 7) \ 8).ToString

@@ -38,7 +38,8 @@ Public Class frmMain
         UcTopology1.ShowTopology()
         cbUserRole.Items.AddRange([Enum].GetNames(GetType(Device_Interface.eUserRole)))
         cbUserRole.SelectedItem = UserRole.ToString
-        cbLanguage.Items.AddRange([Enum].GetNames(GetType(clsText.e_Language)))
+        ' the texts file holds the languages en to es
+        cbLanguage.Items.AddRange([Enum].GetValues(GetType(clsText.e_Language)).Cast(Of clsText.e_Language).Where(Function(l) l <= clsText.e_Language.es).Select(Function(l) l.ToString).ToArray)
         cbLanguage.SelectedItem = Language
     End Sub
 
@@ -50,9 +51,11 @@ Public Class frmMain
     Private Sub RoleOrLanguage_Changed(ByVal sender As Object, ByVal e As EventArgs) Handles cbUserRole.SelectedIndexChanged, cbLanguage.SelectedIndexChanged
         If cbUserRole.SelectedIndex < 0 Or cbLanguage.SelectedIndex < 0 Then Return
         UserRole = [Enum].Parse(GetType(Device_Interface.eUserRole), cbUserRole.Text)
-        Texts.Language = [Enum].Parse(GetType(clsText.e_Language), cbLanguage.Text)
-        Language = Texts.Language.ToString
-        Texts.SetLanguage(Me)
+        If Language <> cbLanguage.Text Then
+            Texts.Language = [Enum].Parse(GetType(clsText.e_Language), cbLanguage.Text)
+            Language = Texts.Language.ToString
+            Texts.SetLanguage(Me)
+        End If
         If Not IsNothing(MasterView) Then MasterView.reOpen(Language, UserRole)
         If Not IsNothing(DeviceView) Then
             DeviceView.ChangeLanguageOrUserRole(Language, Language, UserRole)

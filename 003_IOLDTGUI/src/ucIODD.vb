@@ -49,7 +49,7 @@ Public Class ucIODD
         InitializeComponent()
         RTB.SelectionTabs = {20, 40, 60, 80, 100, 120, 140, 160, 180, 200}
         ' Mono sizes a search box that is created on a hidden tab to nothing; it keeps its designed width.
-        TS_Search_TB.TextBox.MinimumSize = New Size(TS_Search_TB.Width, 0)
+        TS_Search_TB.TextBox.MinimumSize = New Size(100, 0)
         ' The checker output pane stays hidden until TS_Check opens it.
         SplitContainer1.Panel2Collapsed = True
 
@@ -605,6 +605,8 @@ Public Class ucIODD
         SplitContainer1.Panel2Collapsed = True
         ' Runs the IODD setter with the first file name, so vIODD again points under Devices.
         IODD = orgIODDFileName
+        ' The text read goes on screen at once, before Timer2 would take the edited one back from RTB.
+        RTB.Text = sIODD
     End Sub
 
 End Class

@@ -33,6 +33,12 @@ Public Class TestIODDView
         Dim View As ucIODD = Open(TestDeviceCatalog.Restamp(IO.File.ReadAllText(TestIODD.Data(V11)).Replace(vbLf, vbCrLf)), File)
         Assert.Contains("0 error(s)", View.tbOutput.Text)
         Assert.Equal(clsErr.Code.NoError, New clsCRC().CheckCRC(IO.File.ReadAllBytes(File), 0))
+        ' an edit, taken by the view, is reverted to the file's text
+        View.RTB.Text = View.RTB.Text.Replace("<DeviceFunction>", "<xDeviceFunction>")
+        TestMasterView.Until(Function() False, 1.5)
+        View.TS_Revert.PerformClick()
+        TestMasterView.Until(Function() False, 1.5)
+        Assert.DoesNotContain("xDeviceFunction", View.RTB.Text)
     End Sub
 
     <Fact>

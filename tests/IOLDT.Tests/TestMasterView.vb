@@ -17,9 +17,9 @@ Public Class TestMasterView
     Private View As ucMaster
     Private Imported As String = ""
 
-    ' Pumps the window's messages until Condition holds (at most 5 s).
-    Friend Shared Function Until(ByVal Condition As Func(Of Boolean)) As Boolean
-        Dim Limit As Date = Now.AddSeconds(5)
+    ' Pumps the window's messages until Condition holds (at most Seconds).
+    Friend Shared Function Until(ByVal Condition As Func(Of Boolean), Optional ByVal Seconds As Double = 5) As Boolean
+        Dim Limit As Date = Now.AddSeconds(Seconds)
         While Not Condition() And Now < Limit
             Application.DoEvents()
             Threading.Thread.Sleep(20)

@@ -36,6 +36,7 @@ Public Class frmMain
         Ini.CatalogUIInfoWriter = Sub(W) UcCatalog1.GetXMLFromCatalogUIInfo(W)
         UcTopology1.InitializeTopology(Project, AddressOf ChangeMaster, AddressOf ChangeDevice, AddressOf Selected, LLI_UDP, LLI_USB, Nothing, MCtg, DCtg, False)
         UcTopology1.ShowTopology()
+        Texts.SetLanguage(Me)
         cbUserRole.Items.AddRange([Enum].GetNames(GetType(Device_Interface.eUserRole)))
         cbUserRole.SelectedItem = UserRole.ToString
         ' the texts file holds the languages en to es

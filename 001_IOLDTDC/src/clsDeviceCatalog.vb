@@ -76,7 +76,7 @@ Public Class clsDeviceCatalog
             Next
             Dim Imported As New clsDeviceT
             Imported.IODD.ReadIODD(vPathToDevices & "\" & FileName(d), False)
-            Dim ix As Integer = Devices.FindIndex(Function(x) Not IsNothing(x) AndAlso FileName(x) = FileName(d))
+            Dim ix As Integer = Devices.FindIndex(Function(x) FileName(x) = FileName(d))
             If ix >= 0 Then Devices(ix) = Imported Else Devices.Add(Imported)
         Next
         Return Result
@@ -90,7 +90,7 @@ Public Class clsDeviceCatalog
         If IsNothing(d) Then Return False
         Devices.Remove(d)
         For Each f In d.IODD.AssociatedFiles
-            Dim Used As Boolean = Devices.Any(Function(x) Not IsNothing(x) AndAlso x.IODD.AssociatedFiles.Any(Function(a) a.Name = f.Name))
+            Dim Used As Boolean = Devices.Any(Function(x) x.IODD.AssociatedFiles.Any(Function(a) a.Name = f.Name))
             If Not Used AndAlso My.Computer.FileSystem.FileExists(vPathToDevices & "\" & f.Name) Then
                 My.Computer.FileSystem.DeleteFile(vPathToDevices & "\" & f.Name)
             End If
@@ -136,7 +136,7 @@ Public Class clsDeviceCatalog
     End Function
 
     Public Overrides Function GetCatalogKey(ByVal VendorID As Integer, ByVal DeviceID As Integer) As String
-        Dim ix As Integer = Devices.FindIndex(Function(d) Not IsNothing(d) AndAlso d.IODD.ProfileBody.DeviceIdentity.vendorId = VendorID AndAlso d.IODD.ProfileBody.DeviceIdentity.deviceId = DeviceID)
+        Dim ix As Integer = Devices.FindIndex(Function(d) d.IODD.ProfileBody.DeviceIdentity.vendorId = VendorID AndAlso d.IODD.ProfileBody.DeviceIdentity.deviceId = DeviceID)
         Return If(ix < 0, "", "D_" & ix)
     End Function
 

@@ -58,7 +58,7 @@ Public Class clsMasterCatalog
                     My.Computer.FileSystem.CopyFile(GetPathWithSlash(File) & m.Groups(1).Value, vPathToMasters & "\" & m.Groups(1).Value, True)
                 End If
             Next
-            Dim ix As Integer = Masters.FindIndex(Function(x) Not IsNothing(x) AndAlso x.FileName = MT.FileName)
+            Dim ix As Integer = Masters.FindIndex(Function(x) x.FileName = MT.FileName)
             If ix >= 0 Then Masters(ix) = MT Else Masters.Add(MT)
             If TCIUpdate(MT) Then Result = clsErr.Code.UpdateRequired
         Next
@@ -89,7 +89,7 @@ Public Class clsMasterCatalog
     End Function
 
     Public Overrides Function GetMasterType(ByVal VendorID As Integer, ByVal DeviceID As Integer) As clsMasterType
-        Return Masters.FirstOrDefault(Function(x) Not IsNothing(x) AndAlso x.DeviceIdentity.vendorId = VendorID AndAlso x.DeviceIdentity.deviceId = DeviceID)
+        Return Masters.FirstOrDefault(Function(x) x.DeviceIdentity.vendorId = VendorID AndAlso x.DeviceIdentity.deviceId = DeviceID)
     End Function
 
     Public Overrides Function GetMasterType(ByVal catalogKey As String) As clsMasterType

@@ -170,8 +170,10 @@ Public Class clsSimulation
     Private Shared Sub Recheck(ByVal State As Object)
         SyncLock Lock
             Try
-                If Not My.Computer.FileSystem.FileExists(WatchedFile) OrElse IO.File.ReadAllText(WatchedFile) = WatchedText Then Return
-                WatchedText = IO.File.ReadAllText(WatchedFile)
+                If Not My.Computer.FileSystem.FileExists(WatchedFile) Then Return
+                Dim Text As String = IO.File.ReadAllText(WatchedFile)
+                If Text = WatchedText Then Return
+                WatchedText = Text
                 For Each m In XDocument.Parse(WatchedText).Root.Elements("Master")
                     Dim SM As clsSimMaster = vMasters.FirstOrDefault(Function(x) x.IPAddress = Attr(m, "ip"))
                     Dim Ports = m.Elements("Port").ToList

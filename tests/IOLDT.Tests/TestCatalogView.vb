@@ -39,7 +39,7 @@ Public Class TestCatalogView
         Assert.Equal({"M_0_0", "M_1_0", "M_2_0", "D_0_0", "D_1_0"}, Leaves(TV.Nodes))
         Dim PressDelete = Sub(Node As String)
                               TV.SelectedNode = TV.Nodes.Find(Node, True)(0)
-                              GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(TV, {New KeyEventArgs(Keys.Delete)})
+                              TestMasterView.Raise(TV, "OnKeyDown", New KeyEventArgs(Keys.Delete))
                           End Sub
         PressDelete("M_1_0")
         Assert.Equal({"M_0_0", "M_1_0", "D_0_0", "D_1_0"}, Leaves(TV.Nodes))

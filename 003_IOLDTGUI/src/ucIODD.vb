@@ -401,6 +401,7 @@ Public Class ucIODD
         If pos > 0 Then
             RTB.SelectionStart = pos - 1
             RTB.ScrollToCaret()
+            RTB.Select()
         Else
             MsgBox(msg("IODDEditor_ElementNotExist", "The element doesn't exist"), vbOKOnly + vbInformation, cTitel)
         End If

@@ -94,6 +94,7 @@ Public Class ucStructuredTable
     Private Const TabFactor As Integer = 8
     Private DGV_Cell_Value As String = ""
     Private DGV_Cell_CB_Flag As Boolean = False
+    Private DGV_Cell_Left As Point      ' the cell whose text DGV_CellLeave kept
     Private PDOutWriteRunning As Boolean = False
 
 
@@ -417,9 +418,10 @@ Public Class ucStructuredTable
     End Sub
 
     Private Sub DGV_CellLeave(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DGV.CellLeave
-        ' CellLeave is raised before CellEndEdit. So the text a combo box shows is kept here,
-        ' including text typed into a DropDown-style box that is not in its Items. DGV_CellEndEdit
-        ' then uses it instead of the committed cell value.
+        ' Under Windows CellLeave is raised before CellEndEdit. So the text a combo box shows is
+        ' kept here, including text typed into a DropDown-style box that is not in its Items.
+        ' DGV_CellEndEdit then uses it instead of the committed cell value.
+        DGV_Cell_Left = New Point(e.ColumnIndex, e.RowIndex)
         If DGV.Rows(e.RowIndex).Cells(e.ColumnIndex).GetType Is GetType(DataGridViewComboBoxCell) Then
             DGV_Cell_Value = DGV.Rows(e.RowIndex).Cells(e.ColumnIndex).EditedFormattedValue.ToString
             DGV_Cell_CB_Flag = True
@@ -440,7 +442,11 @@ Public Class ucStructuredTable
         End If
 
 
-        ' For combo box cells the text captured in DGV_CellLeave replaces the cell value.
+        ' For combo box cells the text captured in DGV_CellLeave replaces the cell value. Under Mono
+        ' CellEndEdit comes before the cell's own CellLeave, so the text is taken here then. A kept
+        ' text is used once.
+        If DGV_Cell_Left <> New Point(e.ColumnIndex, r) Then DGV_CellLeave(sender, e)
+        DGV_Cell_Left = New Point(-1, -1)
         If DGV_Cell_CB_Flag Then
             CellValue = DGV_Cell_Value
         End If

@@ -77,4 +77,26 @@ Public Class TestMainWindow
         Assert.True(TestMasterView.Until(Function() Views(Of ucDevice)("TPDevice").ucST_Par.WrongDevice))
         Main.Close()
     End Sub
+
+    <Fact>
+    Public Sub TypedParameterIsWrittenAfterAComboCell()
+        Open(0)
+        Views(Of ucMaster)("TPMaster").GoOnline()
+        Dim D = CType(GetType(frmMain).GetField("ViewedDevice", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(Main), IOLDT_D.Device_Interface)
+        Assert.True(TestMasterView.Until(Function() D.DCI.IOL_GetCommState = CI.eDeviceConnected.Connected))
+        Dim Grid As DataGridView = Views(Of ucDevice)("TPDevice").ucST_Par.DGV
+        Dim Cell = Function(Name As String) Grid.Rows.Cast(Of DataGridViewRow).First(Function(R) CStr(R.Cells("HeaderName").Value).Contains(Name)).Cells("Value")
+        ' A refusal's message box is closed, so that the test fails instead of waiting.
+        Dim Closer As New Timer With {.Interval = 200, .Enabled = True}
+        AddHandler Closer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(F) F.Modal).ToList.ForEach(Sub(F) F.Close())
+        Grid.CurrentCell = Cell("Mode")
+        Grid.CurrentCell = Cell("Setpoint")
+        Grid.BeginEdit(True)
+        Grid.EditingControl.Text = "200"
+        Grid.EndEdit()
+        Dim Device = clsSimulation.Masters(0).Ports(0).Device
+        Assert.True(TestMasterView.Until(Function() Device.Store("64.0").SequenceEqual({0, 200})))
+        Closer.Dispose()
+        Main.Close()
+    End Sub
 End Class

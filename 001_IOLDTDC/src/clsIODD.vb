@@ -1246,7 +1246,7 @@ Public Class clsIODD
                     Dim sPath0 As String
                     'ProductRefs
                     sPath0 = "IODevice\CommNetworkProfile\TransportLayers" & _
-                        "\PhysicalLayer\Connection\ProductRef"
+                        "\PhysicalLayer\Connection(" & iCuPara & ")\ProductRef"
                     Anz = xLib.XmlGetNumberOfElements(sXMLIODD, sPath0)
                     For k = 0 To Anz - 1
                         ReDim Preserve CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).ProductRef(k)
@@ -2291,6 +2291,7 @@ Public Class clsIODD
         ' so ReadIODD, which creates slot 0, must have run first.
         iAn0 = ExternalTextCollection.Language.Count
         For iCu = 1 To iAnz
+            sPath = "ExternalTextDocument\Language(" & (iCu - 1) & ")"
             ' IsDefined is checked before parsing, so an unknown language returns an error code
             ' instead of throwing as in ReadIODD.
             If [Enum].IsDefined(GetType(clsText.e_Language), xLib.XmlGetValue(sXMLIODD, sPath, "xml:lang")) Then

@@ -166,9 +166,9 @@ Public Class clsText
                 ' current text unchanged.
                 If Texts(i).excluded = True Then Return ""
                 ' vLanguage is used directly as the slot index. Slots 0 to 4 are filled in the
-                ' same order as e_Language en to es. The fallback order is the chosen language,
-                ' then English, then the default text.
-                If Texts(i).text(vLanguage) <> "" Then
+                ' same order as e_Language en to es; pt, gr and tr have no slot. The fallback
+                ' order is the chosen language, then English, then the default text.
+                If vLanguage < NbLng AndAlso Texts(i).text(vLanguage) <> "" Then
                     Return Texts(i).text(vLanguage)
                 ElseIf Texts(i).text(0) <> "" Then
                     Return Texts(i).text(0)

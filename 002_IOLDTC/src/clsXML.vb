@@ -79,7 +79,7 @@ Public Class clsXML
     Public Function XmlGetValue(ByRef sXML As String, _
                                 ByVal Path As String, _
                                 ByVal ReturnAttribute As String) As String
-        If sXML <> vsXML Then
+        If sXML <> vsXML OrElse IsNothing(X) Then
             X = New clsXMLInfo(sXML)
             vsXML = sXML
         End If
@@ -96,7 +96,7 @@ Public Class clsXML
 
     Public Function XmlGetNumberOfElements(ByRef sXML As String, _
                                            ByVal Path As String) As Integer
-        If sXML <> vsXML Then
+        If sXML <> vsXML OrElse IsNothing(X) Then
             X = New clsXMLInfo(sXML)
             vsXML = sXML
         End If
@@ -303,7 +303,7 @@ Public Class clsXML
         found = False
         Do While IterX.MoveNext
             If WhereAttr <> "" Then
-                If IterX.Current.SelectSingleNode("@" & WhereAttr).Value <> WhereAttrValue Then
+                If IterX.Current.SelectSingleNode("@" & WhereAttr)?.Value <> WhereAttrValue Then
                     Continue Do
                 Else
                     found = True
@@ -316,7 +316,7 @@ Public Class clsXML
         Loop
 
         If found And FindAttr <> "" Then
-            Return IterX.Current.SelectSingleNode("@" & FindAttr).Value
+            Return If(IterX.Current.SelectSingleNode("@" & FindAttr)?.Value, "")
         End If
 
         Return ""
@@ -853,6 +853,7 @@ Friend Class clsXMLInfo
             offset = pos2 + 1
             If Val(Mid(Path, pos1 + 1, pos2 - pos1 - 1)) = 0 Then 'Path Index 0 -> entfernen
                 Path = Mid(Path, 1, pos1 - 1) & Mid(Path, pos2 + 1)
+                offset = pos1
             End If
         Loop
         Return Path

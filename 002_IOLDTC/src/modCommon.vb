@@ -141,7 +141,7 @@ Public Module modCommon
             If Mid(FileWithPath, ix, 1) = "\" Or Mid(FileWithPath, ix, 1) = "/" Then Exit While
             ix -= 1
         End While
-        GetFileWOE = Mid(FileWithPath, ix + 1, Len(FileWithPath) - ix - 4)
+        GetFileWOE = IO.Path.GetFileNameWithoutExtension(Mid(FileWithPath, ix + 1))
     End Function
 
 
@@ -152,6 +152,7 @@ Public Module modCommon
     '---------------------------------------------------------------------------------------------------------------
     Function GetPath(ByVal fileName As String) As String
         If IsNothing(fileName) Then Return ""
+        If InStr(fileName, "\") = 0 And InStr(fileName, "/") = 0 Then Return ""
         While Right(fileName, 1) <> "\" And Right(fileName, 1) <> "/"
             fileName = Left(fileName, Len(fileName) - 1)
         End While
@@ -271,9 +272,12 @@ Public Module modCommon
         Dim img As Image = Nothing
 
         If My.Computer.FileSystem.FileExists(file) Then
+            ' The image keeps reading its stream, so it gets a copy in memory and the file is closed.
             fs = New FileStream(file, FileMode.Open, FileAccess.Read)
-            img = Image.FromStream(fs)
+            Dim ms As New MemoryStream
+            fs.CopyTo(ms)
             fs.Close()
+            img = Image.FromStream(ms)
         End If
 
         Return img
@@ -420,7 +424,7 @@ Public Module modCommon
                     ReDim Preserve inputarray(inputarray.Length)
                     If InStr(input, " ") > 0 Then
                         inputarray(inputarray.Length - 1) = Mid(input, 1, InStr(input, " ") - 1)
-                        input = Mid(input, InStr(input, " ") + 1)
+                        input = LTrim(Mid(input, InStr(input, " ") + 1))
                     Else
                         inputarray(inputarray.Length - 1) = Mid(input, 1)
                         Exit Do
@@ -449,7 +453,7 @@ Public Module modCommon
     Public Function AppPrevInstance(Optional ByVal bShowMsg As Boolean = True, Optional ByVal bAppActivate As Boolean = True) As Boolean
         If System.Diagnostics.Process.GetProcessesByName(System.Diagnostics.Process.GetCurrentProcess.ProcessName).Length > 1 Then
             If bShowMsg Then
-                Return False
+                Return True
             End If
             If bAppActivate Then
                 AppActivate(System.Diagnostics.Process.GetProcessesByName(System.Diagnostics.Process.GetCurrentProcess.ProcessName)(0).Id)

@@ -39,9 +39,13 @@ Public Class clsChecker
         PShell.close()
     End Sub
     Private Sub timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles timer1.Tick
-        ' Pending text is taken and cleared in one step, so each line is appended once.
-        Dim Txt As String = PShell.TextToAdd
-        PShell.TextToAdd = ""
+        ' Pending text is taken and cleared in one step, under the lock of the shell's reader
+        ' threads, so each line is appended once.
+        Dim Txt As String
+        SyncLock PShell
+            Txt = PShell.TextToAdd
+            PShell.TextToAdd = ""
+        End SyncLock
         If Txt <> "" Then 'Es kamen neue Informationen
             tbOutput.AppendText(Txt)
             tbOutput.SelectionStart = tbOutput.Text.Length

@@ -177,7 +177,7 @@ Public Class clsIOLWebDatabase
             Dim p2 As Integer
             p2 = InStr(line, """deviceId"":")
             ' The offset is the length of the key with its quotes and colon: """deviceId"":" is 11
-            ' characters. The same rule gives 18, 9, 13, 12, 14, 19 and 17 below.
+            ' characters. The same rule gives 18, 9, 13, 12, 14, 19 and 16 below.
             If p2 > 0 Then tmp.deviceId = Val(Mid(line, p2 + 11))
             p2 = InStr(line, """hasMoreVersions"":")
             ' Compares the next 4 characters to "true", so any other value reads as False.
@@ -220,7 +220,7 @@ Public Class clsIOLWebDatabase
             p2 = InStr(line, """vendorName"":")
             If p2 > 0 Then tmp.vendorName = StrInQM(Mid(line, p2 + 13))
             p2 = InStr(line, """versionString"":")
-            If p2 > 0 Then tmp.versionString = StrInQM(Mid(line, p2 + 17))
+            If p2 > 0 Then tmp.versionString = StrInQM(Mid(line, p2 + 16))
             tmp = Nothing
         Loop
         Return r

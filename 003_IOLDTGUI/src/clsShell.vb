@@ -50,10 +50,11 @@ Public Class clsShell
     End Sub
 
     Public Sub Command(ByVal cmd As String)
-        StreamInput(cmd)
         ' Lines before the first one containing a row of '=' are dropped. This hides cmd's echo of
-        ' chcp and of the command.
+        ' chcp and of the command. The flag is set before the command is sent, so a fast reply's
+        ' separator line is not missed.
         FirstLine = True
+        StreamInput(cmd)
     End Sub
 
     Private Sub StreamInput(ByVal strText As String)
@@ -68,10 +69,10 @@ Public Class clsShell
             ' Length is never negative, so the loop ends only through the Catch: at end of stream
             ' or when the thread is aborted.
             While er.Length >= 0
-                er = m_Process.StandardError.ReadLine()
                 If er.Length <> 0 Then
                     AddText(er)
                 End If
+                er = m_Process.StandardError.ReadLine()
             End While
         Catch
             AddText("cmd wurde beendet!")
@@ -92,16 +93,18 @@ Public Class clsShell
         End Try
     End Sub
     ''' <summary>
-    ''' Called from both reader threads.
+    ''' Called from both reader threads; the shell itself is the lock that the caller takes too.
     ''' </summary>
     Private Sub AddText(ByVal strText As String)
-        If FirstLine Then
-            If InStr(strText, "===================") > 0 Then
-                FirstLine = False
+        SyncLock Me
+            If FirstLine Then
+                If InStr(strText, "===================") > 0 Then
+                    FirstLine = False
+                    TextToAdd = TextToAdd & strText & vbCrLf
+                End If
+            Else
                 TextToAdd = TextToAdd & strText & vbCrLf
             End If
-        Else
-            TextToAdd = TextToAdd & strText & vbCrLf
-        End If
+        End SyncLock
     End Sub
 End Class

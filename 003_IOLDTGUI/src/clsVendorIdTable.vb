@@ -14,7 +14,7 @@ Public Class clsVendorIdTable
         Public hotline_call As String = ""
 
         Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
-            Return VendorId
+            Return VendorId.CompareTo(CType(obj, clsVendor).VendorId)
         End Function
     End Class
 

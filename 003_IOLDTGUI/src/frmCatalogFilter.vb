@@ -247,5 +247,9 @@ Public Class frmCatalogFilter
             Case 2
                 vUIInfo.IODDRevision = ucCatalog_clsUIInfo.eIODDRevision.V11
         End Select
+        If DoNothing Then Exit Sub
+        DoNothing = True
+        cbDefault.Checked = vUIInfo.CheckDefault()
+        DoNothing = False
     End Sub
 End Class

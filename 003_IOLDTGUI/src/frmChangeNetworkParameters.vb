@@ -27,8 +27,10 @@ Public Class frmChangeNetworkParameters
 
         ctypfnd = MCtg_BL.GetMasterType(vSelectedMaster.VendorID, vSelectedMaster.DeviceID)
 
-        ' If no master type is found, station name visibility keeps its previous state, and so
-        ' does WriteNetworkName.
+        ' If no master type is found, the station name is hidden, so WriteNetworkName is False.
+        tbMasterType.Text = ""
+        tbStationName.Visible = False
+        lblStationName.Visible = False
         If Not IsNothing(ctypfnd) Then
             If (ctypfnd.FieldbusInterface.type = IOLDT_C.modCommNetProfile.eFBCommNetProfile.cComNetProfPNIO) Then
                 tbStationName.Visible = True
@@ -122,8 +124,9 @@ Public Class frmChangeNetworkParameters
         If Me.InvokeRequired Then
             Me.Invoke(New dlg_cmdChange_Click1(AddressOf cmdChange_Click1), CommRef, err)
         Else
-            ' Any reply, whatever err holds, ends the wait and hides the form.
+            ' Any reply ends the wait and hides the form; one with an error changed nothing.
             TimerTimeout.Enabled = False
+            If err <> eError.NoError Then vNetworkParametersChanged = False
 
             Me.Hide()
         End If

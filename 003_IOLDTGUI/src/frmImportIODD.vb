@@ -143,7 +143,7 @@ Public Class frmImportIODD
         FolderBrowserDialog1.RootFolder = Environment.SpecialFolder.MyComputer
         FolderBrowserDialog1.SelectedPath = cbPath.Text
         FolderBrowserDialog1.ShowNewFolderButton = False
-        FolderBrowserDialog1.ShowDialog()
+        If FolderBrowserDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
 
         'End if dialog canceled 
         If FolderBrowserDialog1.SelectedPath = "" Then Exit Sub
@@ -217,7 +217,9 @@ Public Class frmImportIODD
                                                                 FileIO.SearchOption.SearchAllSubDirectories, _
                                                                 FiltExt)
                     Catch exErr2
-
+                        ' Both attempts failed: the error is shown and no file is listed.
+                        MsgBox(msg("DirectoryNotAccessible", "Access to this path is denied"), MsgBoxStyle.Exclamation, cTitel)
+                        Files = New ReadOnlyCollection(Of String)(New String() {})
                     End Try
 
                 End Try
@@ -353,9 +355,10 @@ Public Class frmImportIODD
 
         If Value = 0 Then tbVendorId.Text = ""
 
-        ' Vendor IDs are 16 bit. Anything above 65535 clears the box.
+        ' Vendor IDs are 16 bit. Anything above 65535 clears the box and removes the filter.
         If Value > 65535 Then
             tbVendorId.Text = ""
+            Value = 0
         End If
 
 
@@ -407,9 +410,11 @@ Public Class frmImportIODD
 
         If Value = 0 Then tbDeviceId.Text = ""
 
-        ' Device IDs are 24 bit, so 16777215 is the largest value that is kept.
+        ' Device IDs are 24 bit, so 16777215 is the largest value that is kept; a larger one
+        ' removes the filter.
         If Value > 16777215 Then
             tbDeviceId.Text = ""
+            Value = 0
 
         End If
 

@@ -63,8 +63,8 @@ Public Class frmMasterDiscovery
         End Select
 
         SearchSpecific = False
-        SearchAsOpened()
         DoNothing = False
+        SearchAsOpened()
     End Sub
 
     Private Sub SearchAsOpened()
@@ -169,7 +169,7 @@ Public Class frmMasterDiscovery
                             End If
                         End If
                         If CheckOK Then
-                            DGV.Rows.Add()
+                            DGV.Rows(DGV.Rows.Add()).Tag = ix
                             DGV.Rows(DGVIx).Cells("DGVC_Fieldbus").Value = CType(MType.FieldbusInterface.type, IOLDT_C.modCommNetProfile.eFBCommNetProfile).ToString
                             Dim DisplayText As String = ""
                             ' The three states are distinct, so at most one suffix applies.
@@ -216,7 +216,7 @@ Public Class frmMasterDiscovery
                             End If
 
                             If MTypeOK Then
-                                DGV.Rows.Add()
+                                DGV.Rows(DGV.Rows.Add()).Tag = ix
                                 Dim CheckText As String = ""
                                 Select Case df.MasterDiscoveryGet(ix).FW_OutOfDate
                                     Case IOLDT_CI.CI_LLI.eOutOfDate.NotSupported
@@ -242,7 +242,7 @@ Public Class frmMasterDiscovery
                     End If
                 Else
                     DLLMsgDone = True
-                    DGV.Rows.Add()
+                    DGV.Rows(DGV.Rows.Add()).Tag = ix
                     df.MasterDiscoveryGet(ix).FW_OutOfDate = IOLDT_CI.CI_LLI.eOutOfDate.NoMasterFound
                     DGV.Rows(DGVIx).Cells("DGVC_Fieldbus").Value = "unknown"
                     DGV.Rows(DGVIx).Cells("DGVC_VendorName").Value = "unknown"
@@ -266,7 +266,7 @@ Public Class frmMasterDiscovery
         If e.RowIndex < 0 Then Exit Sub
         ' Only False and Unknown lead to assignment. Every other state explains to the user why
         ' the master cannot be used.
-        Select Case df.MasterDiscoveryGet(e.RowIndex).FW_OutOfDate
+        Select Case df.MasterDiscoveryGet(DGV.Rows(e.RowIndex).Tag).FW_OutOfDate
             Case IOLDT_CI.CI_LLI.eOutOfDate.False, IOLDT_CI.CI_LLI.eOutOfDate.Unknown
                 Assign()
             Case IOLDT_CI.CI_LLI.eOutOfDate.UpdateRequired
@@ -288,7 +288,7 @@ Public Class frmMasterDiscovery
         If DGV.SelectedRows.Count > 0 Then
             ' Unlike double-click, the context-menu Assign does nothing for NoMasterFound,
             ' NoDriver and NotSupported rows.
-            Select Case df.MasterDiscoveryGet(DGV.SelectedRows(0).Index).FW_OutOfDate
+            Select Case df.MasterDiscoveryGet(DGV.SelectedRows(0).Tag).FW_OutOfDate
                 Case IOLDT_CI.CI_LLI.eOutOfDate.False, IOLDT_CI.CI_LLI.eOutOfDate.Unknown
                     Assign()
                 Case IOLDT_CI.CI_LLI.eOutOfDate.UpdateRequired
@@ -342,7 +342,7 @@ Public Class frmMasterDiscovery
             ' Blink is sent over UDP to the selected row's address. The Opening handler shows this
             ' item only for Ethernet-based fieldbus types.
             vLLI_UDP.LLI_MasterDiscoveryBlinkReq _
-            (df.MasterDiscoveryGet(DGV.SelectedRows(0).Index).IPAddress, Nothing)
+            (df.MasterDiscoveryGet(DGV.SelectedRows(0).Tag).IPAddress, Nothing)
         End If
     End Sub
 
@@ -375,11 +375,11 @@ Public Class frmMasterDiscovery
     (ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) _
     Handles CMSDGV.Opening
         If DGV.SelectedRows.Count = 1 Then
-            Dim VendorID As String = df.MasterDiscoveryGet(DGV.SelectedRows(0).Index).VendorID
-            Dim DeviceID As String = df.MasterDiscoveryGet(DGV.SelectedRows(0).Index).DeviceID
+            Dim VendorID As String = df.MasterDiscoveryGet(DGV.SelectedRows(0).Tag).VendorID
+            Dim DeviceID As String = df.MasterDiscoveryGet(DGV.SelectedRows(0).Tag).DeviceID
             ' If any of the low three bits of MasterConfigStatus are set, Change Network
             ' Parameters is hidden for this master.
-            Dim NoIPDevice As Boolean = (df.MasterDiscoveryGet(DGV.SelectedRows(0).Index).MasterConfigStatus And 7) <> 0
+            Dim NoIPDevice As Boolean = (df.MasterDiscoveryGet(DGV.SelectedRows(0).Tag).MasterConfigStatus And 7) <> 0
             Dim MType As IOLDT_MC.clsMasterType = MCtg_BL.GetMasterType(VendorID, DeviceID)
             If IsNothing(MType) = False Then
                 Select Case MType.FieldbusInterface.type
@@ -404,10 +404,10 @@ Public Class frmMasterDiscovery
                 Me.CMSDGV_Assign.Visible = False
                 CMSDGV_Blink.Visible = False
                 CMSDGV_ChangeNetworkParameters.Visible = False
-                Me.CMSDGV.Close()
+                e.Cancel = True
             End If
         Else
-            Me.CMSDGV.Close()
+            e.Cancel = True
         End If
         ' With several rows selected, only Assign is offered. Blink and Change Network Parameters
         ' act on a single master.
@@ -454,7 +454,7 @@ Public Class frmMasterDiscovery
         Do
             IPAddress = InputBox(msg("EnterIP", "Please enter IP address"), msg("EnterIPTitel", "Search by IP address"), DefaultSearchIP)
             If IPAddress = "" Then Exit Sub
-            ValidIP = System.Text.RegularExpressions.Regex.IsMatch(IPAddress, "\b((25[0-5]|2[0-4][0-9]|[01]?[0-9][0-9]?)\.){3}(25[0-5]|2[0-4][0-9]|[01]?[0-9][0-9]?)$\b")
+            ValidIP = System.Text.RegularExpressions.Regex.IsMatch(IPAddress, "^((25[0-5]|2[0-4][0-9]|[01]?[0-9][0-9]?)\.){3}(25[0-5]|2[0-4][0-9]|[01]?[0-9][0-9]?)$\b")
         Loop While ValidIP = False
         ' The address becomes the default for the next prompt and for Repeat.
         DefaultSearchIP = IPAddress

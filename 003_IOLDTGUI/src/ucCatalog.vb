@@ -137,6 +137,7 @@ Partial Public Class ucCatalog
 
                 SelectNode(TVCatalog, TVCatalog.Nodes, node.Name)
             Else
+                NodeAtMouseDown = ""
                 SetTSMctg(False, True, True)
             End If
 
@@ -363,6 +364,7 @@ Partial Public Class ucCatalog
         With New frmCatalogFilter
             .Open(vUIInfo, vMCtg_UI, vDCtg_UI)
             .ShowDialog()
+            .Dispose()
         End With
         ReloadCatalog()
         vUIInfo.RestoreExpantion(TVCatalog)

@@ -22,6 +22,7 @@ Friend Class ucCatalog_clsImport
         Dim frm As New frmImportIODD
             frm.open(DCtg_UI, vParent, VID, DID, RID)
             frm.ShowDialog()
+            frm.Dispose()
 
     End Sub
 

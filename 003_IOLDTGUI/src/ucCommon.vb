@@ -60,6 +60,8 @@ Public Class ucCommon
                 If IsNothing(.VariantConnection) <> True Then
                     If IsNothing(.VariantConnection.ConnectionSymbolImg) <> True Then
                         Me.PBConnection.Image = .VariantConnection.ConnectionSymbolImg
+                    Else
+                        Me.PBConnection.Image = Nothing
                     End If
                     Me.tbConnectionDescription.Text = .VariantConnection.Description
                     Dim wiring As clsDeviceType.clsConnection = .VariantConnection
@@ -77,13 +79,16 @@ Public Class ucCommon
                     Me.AddWire(wiring.Wire9, 9)
                 Else
                     Me.PBConnection.Image = Nothing
+                    Me.tbConnectionDescription.Text = ""
                     Me.DGVConnection.Rows.Clear()
                 End If
-                ' Only the unknown and connected states leave the two buttons as they are; any
-                ' other state hides them. With no DCI the buttons are not touched.
+                ' The unknown and connected states show the two buttons; any other state hides
+                ' them. With no DCI the buttons are not touched.
                 If IsNothing(pD.DCI) <> True Then
                     Select Case pD.DCI.IOL_GetCommState()
                         Case IOLDT_CI.CI.eDeviceConnected.unknown, IOLDT_CI.CI.eDeviceConnected.yes             'FFh unknown state
+                            Me.cmdOperate.Visible = True
+                            Me.cmdDSStore.Visible = True
                         Case Else
                             Me.cmdOperate.Visible = False
                             Me.cmdDSStore.Visible = False

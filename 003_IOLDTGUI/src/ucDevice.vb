@@ -262,7 +262,7 @@ Public Class ucDevice
     ''' </summary>
     Private Function isPDCondition(ByVal Index As Integer, ByVal subindex As Integer) As Boolean
 
-        If D.DeviceType.ProfileBody.DeviceFunction.ProcessDataCollection.Length = 1 Then Return False
+        If IsNothing(D.DeviceType.ProfileBody.DeviceFunction.ProcessDataCollection) OrElse D.DeviceType.ProfileBody.DeviceFunction.ProcessDataCollection.Length = 1 Then Return False
 
         'get first Condition tpr active PD
         Dim Condition As clsIODD.s_Condition
@@ -281,8 +281,8 @@ Public Class ucDevice
     ''' is on text, so "01" does not match "1".
     ''' </summary>
     Private Function GetActivePDIndex() As Integer
-        ' With a single entry there is no condition to evaluate, so layout 0 is used.
-        If D.DeviceType.ProfileBody.DeviceFunction.ProcessDataCollection.Length = 1 Then Return 0
+        ' With a single entry, or none, there is no condition to evaluate, so layout 0 is used.
+        If IsNothing(D.DeviceType.ProfileBody.DeviceFunction.ProcessDataCollection) OrElse D.DeviceType.ProfileBody.DeviceFunction.ProcessDataCollection.Length = 1 Then Return 0
 
         'get first Condition tpr active PD
         Dim Condition As clsIODD.s_Condition

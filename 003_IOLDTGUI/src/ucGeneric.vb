@@ -451,7 +451,7 @@ Public Class ucGeneric
             ' The value must be numeric and lie in 0..max. Val also accepts a prefix such as
             ' "&H10", which becomes "16". CInt rounds fractions, so "1.7" becomes "2". Anything
             ' else becomes "0".
-            If IsNumeric(tb.Text) AndAlso (CInt(Val(tb.Text)) >= 0 And CInt(Val(tb.Text)) <= max) Then
+            If IsNumeric(tb.Text) AndAlso (Math.Round(Val(tb.Text)) >= 0 And Math.Round(Val(tb.Text)) <= max) Then
                 tb.Text = CInt(Val(tb.Text)).ToString
             Else
                 tb.Text = "0"

@@ -316,11 +316,11 @@ Public Class ucIODD
     End Function
 
     Private Function SetColoring(ByRef start As Integer, ByVal length As Integer, ByVal col As Color, titel As String) As Boolean
-        ' Static: it holds the previous span start across calls, and a call with start 0 resets it
-        ' for a new scan.
+        ' Static: it holds the previous span start across calls, and the first span of a new scan
+        ' (start 0, or an empty ColoringList) resets it.
         Static startcheck As Integer
         'For chk syntax
-        If start = 0 Then startcheck = 0
+        If start = 0 Or ColoringList.Length = 0 Then startcheck = 0
         If length < 1 Or start + length > sIODD.Length Then Return False
         If start < startcheck Then Return False
         startcheck = start
@@ -501,8 +501,9 @@ Public Class ucIODD
         If Not My.Computer.FileSystem.DirectoryExists(PathUserData & "\Temp") Then
             MkDir(PathUserData & "\Temp")
         End If
-        ' The checker reads from disk. sIODD follows RTB only as of the last Timer2 tick after an
-        ' edit; an unedited text is the file as read, which keeps its bytes (line ends, encoding).
+        ' The checker reads from disk. An edit not yet taken by Timer2 is taken here; an unedited
+        ' text is the file as read, which keeps its bytes (line ends, encoding).
+        If RTB_TextChanged_Indicator And Not Timer1.Enabled Then sIODD = RTB.Text
         If sIODD <> sIODDlast.Replace(vbCrLf, vbLf) Then My.Computer.FileSystem.WriteAllText(vIODD, sIODD, False)
         SplitContainer1.Panel2Collapsed = False
         Checker.Activate()
@@ -542,6 +543,7 @@ Public Class ucIODD
     End Sub
 
     Private Function GetPosition(ByRef text As String, ByVal line As Integer) As Integer
+        If line <= 1 Then Return 0
         Dim actLine As Integer = 1
         For pos As Integer = 0 To text.Length - 1
             If text(pos) = ControlChars.Lf Then actLine += 1

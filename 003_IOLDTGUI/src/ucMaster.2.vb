@@ -176,8 +176,8 @@ Partial Public Class ucMaster
                     End If
                 Next
             End If
+            DisplayControl()
         End If
-        DisplayControl()
     End Sub
 
     Private Sub GoOnline2(ByVal Port As UInt32, ByRef err As CI.eError)

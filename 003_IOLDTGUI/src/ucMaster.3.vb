@@ -585,7 +585,7 @@ SIO_ERR:
 
             If DGV_Ports.Columns("p_Module").Visible Then w += DGV_Ports.Columns("p_Module").Width
             If DGV_Ports.Columns("p_Port").Visible Then w += DGV_Ports.Columns("p_Port").Width
-            w += DGV_Ports.Columns("p_Pin").Width
+            If DGV_Ports.Columns("p_Pin").Visible Then w += DGV_Ports.Columns("p_Pin").Width
             w += DGV_Ports.Columns("p_PortType").Width
             w += DGV_Ports.Columns("p_Mode").Width
             w += DGV_Ports.Columns("p_ModeDetails").Width

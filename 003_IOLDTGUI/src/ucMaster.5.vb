@@ -500,7 +500,7 @@ Partial Public Class ucMaster
             Exit Sub
         End If
 
-        IOLM.IOL_Master_Port_byRow(Me.DGV_Ports.SelectedRows.Item(0).Index).DSstate = eDSState.NONE_0
+        IOLM.IOL_Master_Port(Port).DSstate = eDSState.NONE_0
         Me.tb_DS_State.Text = eDSState.NONE_0.ToString
     End Sub
 
@@ -527,7 +527,7 @@ Partial Public Class ucMaster
             Exit Sub
         End If
 
-        IOLM.IOL_Master_Port_byRow(Me.DGV_Ports.SelectedRows.Item(0).Index).DSstate = eDSState.NONE_0
+        IOLM.IOL_Master_Port(Port).DSstate = eDSState.NONE_0
         Me.tb_DS_State.Text = eDSState.NONE_0.ToString
     End Sub
 

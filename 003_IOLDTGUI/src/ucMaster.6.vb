@@ -183,8 +183,8 @@ Check_Length:
         Dim isa As UInt64
 
         _sa = tb_SA.Text
-        ' Val reads the text as decimal, unlike the hex unique ID.
-        isa = Val(_sa)
+        ' Val reads the text as decimal, unlike the hex unique ID. A negative value gives 0.
+        isa = Math.Max(Val(_sa), 0)
         ' Values above &H6F (111) are clamped to 111 rather than rejected.
         If isa > &H6FUI Then
             isa = &H6FUI

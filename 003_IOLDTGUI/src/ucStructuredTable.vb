@@ -621,8 +621,7 @@ Public Class ucStructuredTable
     Private Sub DGV_CellMouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles DGV.CellMouseClick
 
         Dim Data() As Byte
-        ' Kept for CellMouseClick1 and DGV_EditingControlShowing, which get no row index of their
-        ' own.
+        ' Kept for CellMouseClick1, which gets no row index of its own.
         cbRowIndex = e.RowIndex
 
         ' Column indices follow the designer order: 0 Name, 2 Value, 3 Bool, 4 State.
@@ -850,10 +849,11 @@ Public Class ucStructuredTable
         End If
         ShowRowsBusy = True
 
-        ' CollapseLevel is True while under a collapsed header. LevelMax is the level of a header
-        ' whose condition failed, with 255 meaning none. It hides every deeper row until a header
-        ' at that level or above appears.
+        ' CollapseLevel is True while under a collapsed header, CollapseAt is that header's level.
+        ' LevelMax is the level of a header whose condition failed, with 255 meaning none. It hides
+        ' every deeper row until a header at that level or above appears.
         Dim CollapseLevel As Boolean = False
+        Dim CollapseAt As Integer = 255
         Dim LevelMax As Integer = 255
         If Rows.Length > 0 And DGV.Rows.Count > 0 Then
             CollapseLevel = False
@@ -862,14 +862,18 @@ Public Class ucStructuredTable
                 DGV.Rows(row).Visible = True
                 If Rows(row).isHeader Then
                     ' A header deeper than the start row is hidden by a collapsed ancestor and
-                    ' adds its own collapsed flag for the rows below it.
+                    ' adds its own collapsed flag for the rows below it. A header at the collapsed
+                    ' one's level or above ends that group.
                     If Rows(row).Level > Rows(RowIndex).Level Then
+                        If CollapseLevel And Rows(row).Level <= CollapseAt Then CollapseLevel = False
                         DGV.Rows(row).Visible = Not CollapseLevel
+                        If Not CollapseLevel And Rows(row).collapsed Then CollapseAt = Rows(row).Level
                         CollapseLevel = CollapseLevel Or Rows(row).collapsed
                     Else
                         ' A header at the start row's level or higher begins a new group, so only
                         ' its own flag counts.
                         CollapseLevel = Rows(row).collapsed
+                        CollapseAt = Rows(row).Level
                     End If
 
                     If Rows(row).Level <= LevelMax Then
@@ -997,9 +1001,9 @@ Public Class ucStructuredTable
                 RemoveHandler cb.SelectedIndexChanged, AddressOf Me.ComboBox_SelectedIndexChanged
                 AddHandler cb.SelectedIndexChanged, AddressOf Me.ComboBox_SelectedIndexChanged
 
-                ' cbRowIndex is the row of the last mouse click. An edit started by keystroke uses
-                ' whatever row was clicked last.
-                If Rows(cbRowIndex).Value.ValueType = eValueType.valueRangeWithEnum Then 'If CB contains ValueBased Enums allow editing
+                ' The editing control belongs to the current cell, whether the edit was started by a
+                ' click or by a keystroke.
+                If Rows(DGV.CurrentCell.RowIndex).Value.ValueType = eValueType.valueRangeWithEnum Then 'If CB contains ValueBased Enums allow editing
                     ' DropDown lets the user type a value that is not in the list. Other
                     ' enumerations stay a pick list.
                     cb.DropDownStyle = ComboBoxStyle.DropDown
@@ -1029,9 +1033,9 @@ Public Class ucStructuredTable
         ' restarts the timer.
         TimerProcessDataSema = 2
         ' Polling needs ESTABCOM. COMREADY, which ParComm also accepts for writes, is treated here
-        ' like no connection. Only the first ProcessDataCollection entry is used, so it must
-        ' exist.
-        If D.DCI.IOL_GetCommState = IOLDT_CI.CI.eCommState.ESTABCOM And Not WrongDevice Then
+        ' like no connection, as is a device without a communication interface. Only the first
+        ' ProcessDataCollection entry is used, so it must exist.
+        If Not IsNothing(D.DCI) AndAlso (D.DCI.IOL_GetCommState = IOLDT_CI.CI.eCommState.ESTABCOM And Not WrongDevice) Then
 
             'Sync
             If D.DeviceType.ProfileBody.DeviceFunction.ProcessDataCollection(0).ProcessDataIn.bitLength = 0 Then TimerProcessDataSema = TimerProcessDataSema - 1

@@ -306,8 +306,8 @@ Public Class ucTopology
         Dim M_Key As clsMasterType = MCtg_BL.GetMasterType(DF.VendorID, DF.DeviceID)
         Dim T_Key As String
         Dim Subnet As clsFBCommNetProfile
-        ' TopoNodeAtMouseDown keeps the last right-clicked node. A search started from the button
-        ' therefore also targets that node, unless a right-click on empty space has cleared it.
+        ' TopoNodeAtMouseDown keeps the last right-clicked node; a search started from the button
+        ' clears it first, so the master goes to the subnet of its own fieldbus.
         If IsNothing(TopoNodeAtMouseDown) Then
             Subnet = New clsFBCommNetProfile(M_Key.FieldbusInterface.type)
             T_Key = "SUB_" & Subnet.Abbr & "000"
@@ -626,6 +626,7 @@ Public Class ucTopology
 #Region " Search Master buttons "
     Private Sub cmdSearchMaster_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSearchMaster.Click
         ' Unlike the context menu, this always searches every fieldbus type.
+        TopoNodeAtMouseDown = Nothing
         Dim Next_MasterDiscoveryFrame As frmMasterDiscovery = New frmMasterDiscovery
         Next_MasterDiscoveryFrame.open(0, Nothing, LLI_UDP, LLI_USB, LLI_RSLinx, MCtg_BL)
         Next_MasterDiscoveryFrame.ShowDialog(Me)

@@ -609,7 +609,7 @@ Public Class clsGSDPN
                    Slots(Slots.Length - 1) = CInt(Val(AllowedInSlots))
                    System.Array.Sort(Slots)
                    Return Slots
-               ElseIf InStr(AllowedInSlots, "..") > 0 Then
+               ElseIf InStr(AllowedInSlots, "..") > 0 AndAlso InStr(Trim(Left(AllowedInSlots, InStr(AllowedInSlots, "..") - 1)), " ") = 0 Then
                    FirstSlot = CInt(Val(Left(AllowedInSlots, InStr(AllowedInSlots, "..") - 1)))
                    AllowedInSlots = Trim(Mid(AllowedInSlots, InStr(AllowedInSlots, "..") + 2, AllowedInSlots.Length))
                    If InStr(AllowedInSlots, " ") > 0 Then

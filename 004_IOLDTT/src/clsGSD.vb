@@ -148,9 +148,9 @@ Public Class clsDPSnippet
             ' GetSubLines moves i to the EndModule line, so the loop resumes after the block.
             If UCase(Left(Lines(i), 6)) = UCase("Module") Then
                 SubLines = GetSubLines(Lines, i, "EndModule")
-                ' One malformed block makes the import return False, but the modules appended
-                ' before it stay in Modules.
-                If GetModulDefinition(SubLines) = False Then Return False
+                ' One malformed or unterminated block makes the import return False, but the
+                ' modules appended before it stay in Modules.
+                If IsNothing(SubLines) OrElse GetModulDefinition(SubLines) = False Then Return False
             End If
         Next
 
@@ -187,11 +187,12 @@ Public Class clsDPSnippet
     ''' <returns>Strinarray mit Zeilzen</returns>
     Private Function GetSubLines(ByRef Lines() As String, ByRef i As Integer, ByVal EndDef As String) As String()
         ' The result holds the start line through the EndDef line, and i is left on the EndDef
-        ' line.
+        ' line. Without an EndDef line the result is Nothing.
         Dim SubLines(0) As String
         SubLines(0) = Lines(i)
         Do
             i += 1
+            If i >= Lines.Length Then Return Nothing
             ReDim Preserve SubLines(SubLines.Length)
             Lines(i) = CleanLine(Lines(i))
             SubLines(SubLines.Length - 1) = Lines(i)
@@ -204,11 +205,13 @@ Public Class clsDPSnippet
     ''' </summary>
     Private Function GetModulDefinition(ByVal Lines() As String) As Boolean
         ' Lines(0) must read Module = "Name" followed by hex bytes. Lines(1) holds the reference,
-        ' and Lines(2) may hold the parameter bytes.
+        ' and Lines(2) may hold the parameter bytes or the end line.
+        If Lines.Length < 3 Then Return False
         If InStr(Lines(0), "=") = 0 Then Return False
         Dim s As String = Mid(Lines(0), InStr(Lines(0), "=") + 1, Lines(0).Length).Trim(" ")
         If Not Mid(s, 1, 1) = """" Then Return False
         s = Mid(s, 2, s.Length)
+        If InStr(s, """") = 0 Then Return False
         Dim ModulName As String = Left(s, InStr(s, """") - 1)
         s = Mid(s, InStr(s, """") + 1, s.Length).Trim(" ")
         ' Each byte takes 6 characters ("0xNN, "), and the last one lacks ", ". For "0x13, 0x20"
@@ -273,8 +276,9 @@ Public Class clsDPSnippet
                     Modules(Modules.Length - 1).NbOfInputData = 0
                     Modules(Modules.Length - 1).NbOfOutputData = ((Config(1) And 63) + 1) * j
                 ' Here Config(1) gives the output length and Config(2) the input length, so three
-                ' bytes are needed.
+                ' bytes are needed; with two the module is refused.
                 Case &HC0   'Input- Outputdatenobjekt  11xxxxxx (Inputbyte, Outputbyte)
+                    If Config.Length < 3 Then Return False
                     Dim j As Integer
                     If Config(1) And 64 Then
                         j = 2

@@ -105,21 +105,21 @@ Public Class clsRegistry
         ' key opened read-only cannot create subkeys.
         If IsNothing(MyKey) Then
             MyKey = Registry.LocalMachine.OpenSubKey("Software", True)
-            MyKey.CreateSubKey("PROFIBUS International")
+            MyKey.CreateSubKey("PROFIBUS International").Close()
         End If
         MyKey.Close()
 
         MyKey = Registry.LocalMachine.OpenSubKey("Software\PROFIBUS International\TCI", True)
         If IsNothing(MyKey) Then
             MyKey = Registry.LocalMachine.OpenSubKey("Software\PROFIBUS International", True)
-            MyKey.CreateSubKey("TCI")
+            MyKey.CreateSubKey("TCI").Close()
         End If
         MyKey.Close()
 
         MyKey = Registry.LocalMachine.OpenSubKey("Software\PROFIBUS International\TCI\Tools", True)
         If IsNothing(MyKey) Then
             MyKey = Registry.LocalMachine.OpenSubKey("Software\PROFIBUS International\TCI", True)
-            MyKey.CreateSubKey("Tools")
+            MyKey.CreateSubKey("Tools").Close()
         End If
         MyKey.Close()
 
@@ -129,7 +129,7 @@ Public Class clsRegistry
         ' written into it.
         If IsNothing(MyKey) Then
             MyKey = Registry.LocalMachine.OpenSubKey("Software\PROFIBUS International\TCI\Tools", True)
-            MyKey.CreateSubKey(Me.vGUID)
+            MyKey.CreateSubKey(Me.vGUID).Close()
             MyKey.Close()
             MyKey = Registry.LocalMachine.OpenSubKey("Software\PROFIBUS International\TCI\Tools\" & Me.vGUID, True)
         End If
@@ -161,7 +161,7 @@ Public Class clsRegistry
             MyKey = Registry.LocalMachine.OpenSubKey("Software\PROFIBUS International\TCI\" & DevType, True)
             If IsNothing(MyKey) Then
                 MyKey = Registry.LocalMachine.OpenSubKey("Software\PROFIBUS International\TCI", True)
-                MyKey.CreateSubKey(DevType)
+                MyKey.CreateSubKey(DevType).Close()
             End If
             MyKey.Close()
 
@@ -172,7 +172,7 @@ Public Class clsRegistry
                     If IsNothing(MyKey) Then
                         MyKey = Registry.LocalMachine.OpenSubKey("Software\PROFIBUS International\TCI\" & _
                             DevType, True)
-                        MyKey.CreateSubKey(DevList(i))
+                        MyKey.CreateSubKey(DevList(i)).Close()
                     End If
                     MyKey.Close()
 
@@ -181,7 +181,7 @@ Public Class clsRegistry
                     If IsNothing(MyKey) Then
                         MyKey = Registry.LocalMachine.OpenSubKey("Software\PROFIBUS International\TCI\" & _
                             DevType & "\" & DevList(i), True)
-                        MyKey.CreateSubKey(vGUID)
+                        MyKey.CreateSubKey(vGUID).Close()
                     End If
                     MyKey.Close()
                 Next

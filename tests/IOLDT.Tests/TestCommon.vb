@@ -17,6 +17,10 @@ Public Class TestCommon
         T.Language = clsText.e_Language.de
         Assert.Equal("", T.Getmsg("Hidden", "H"))
         Assert.Equal("New", T.Getmsg("NewId", "New"))
+        ' a language without a slot in the texts file takes English
+        T.Language = clsText.e_Language.pt
+        Assert.Equal("Test EN", T.Getmsg("frmTest.text", "Test"))
+        T.Language = clsText.e_Language.de
         Using F As New Form With {.Name = "frmTest", .Text = "Test"}
             Dim B As New Button With {.Name = "btnOk", .Text = "OK"}
             Dim Box As New TextBox With {.Name = "tbValue", .Text = "12"}
@@ -36,6 +40,10 @@ Public Class TestCommon
         Assert.Equal(2, X.XmlGetNumberOfElements(xml, "a\b"))
         Assert.Equal("2", X.XmlGetValue(xml, "a\b(1)", "v"))
         Assert.Equal("t", X.XmlGetValue(xml, "a\b(1)\c", ""))
+        ' a node without the attribute asked for is passed over
+        Dim Doc As String = "<IODevice xmlns=""http://www.io-link.com/IODD/2010/10""><b/><b w=""1"" f=""x""/></IODevice>"
+        Assert.Equal("x", X.GetAttributeValue(Doc, "/iodd:IODevice/iodd:b", "w", "1", "f"))
+        Assert.Equal("", X.GetAttributeValue(Doc, "/iodd:IODevice/iodd:b", "w", "1", "g"))
         Assert.Equal("1.5", GetVal("1,5"))
         Assert.Equal("31", GetVal("0x1F"))
         Assert.Equal("5", GetVal("0b101"))

@@ -83,6 +83,22 @@ Public Class TestIODD
     End Sub
 
     <Fact>
+    Public Sub EachConnectionAndLanguageReadsItsOwnElements()
+        Dim Two As String = IO.File.ReadAllText(V11).Replace("Stamp", "NoStamp").Replace("</Connection>",
+            "</Connection><Connection xsi:type=""M12-4ConnectionT""><ProductRef productId=""TS100"" /><ProductRef productId=""TS100-B"" /></Connection>")
+        Dim IODD As New clsIODD
+        Assert.Equal(clsErr.Code.NoError, IODD.ReadIODD(TempFile("two.xml", Two), True))
+        Assert.Equal({"TS100"}, IODD.CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(0).ProductRef)
+        Assert.Equal({"TS100", "TS100-B"}, IODD.CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(1).ProductRef)
+        Dim Doc As String = "<ExternalTextDocument><Language xml:lang=""it""><Text id=""TI_X"" value=""Punto"" /></Language>" &
+            "<Language xml:lang=""es""><Text id=""TI_X"" value=""Punto de ajuste"" /></Language></ExternalTextDocument>"
+        Dim n As Integer = IODD.ExternalTextCollection.Language.Length
+        Assert.Equal(clsErr.Code.NoError, IODD.ReadExternalTextDocument(Text.Encoding.UTF8.GetBytes(Doc), 0))
+        Assert.Equal(clsText.e_Language.es, IODD.ExternalTextCollection.Language(n + 1).xmllang)
+        Assert.Equal("Punto de ajuste", Txt(IODD, "TI_X", clsText.e_Language.es))
+    End Sub
+
+    <Fact>
     Public Sub VendorProfileKeepsTheRevision()
         Dim Wireless As String = IO.File.ReadAllText(V11).Replace("Stamp", "NoStamp").Replace("<Variable id=""V_Setpoint""",
             "<Variable id=""V_P0"" index=""16000"" accessRights=""ro"" defaultValue=""CommNetProfile""><Datatype xsi:type=""StringT"" fixedLength=""16"" encoding=""UTF-8"" /><Name textId=""TI_Off"" /></Variable>" &

@@ -206,7 +206,7 @@ Public Class frmMasterDiscovery
                                     ElseIf MstrType.VendorID = df.MasterDiscoveryGet(ix).VendorID And MstrType.DeviceID = "" Then
                                         MTypeOK = True
                                         Exit For
-                                    ElseIf MstrType.VendorID = df.MasterDiscoveryGet(ix).VendorID And MstrType.DeviceID = df.MasterDiscoveryGet(ix).DeviceID Then
+                                    ElseIf MstrType.VendorID = df.MasterDiscoveryGet(ix).VendorID AndAlso MstrType.DeviceID = df.MasterDiscoveryGet(ix).DeviceID Then
                                         MTypeOK = True
                                         Exit For
                                     End If

@@ -33,7 +33,7 @@ Public Class TestGSD
             "<?xml version=""1.0"" encoding=""utf-8""?>" &
             "<ISO15745Profile><ProfileBody><DeviceIdentity VendorID=""0x1000"" DeviceID=""0x0042""><VendorName Value=""Simtek Automation""/></DeviceIdentity>" &
             "<ApplicationProcess><DeviceAccessPointList><DeviceAccessPointItem ID=""DAP1"">" &
-            "<UseableModules><ModuleItemRef ModuleItemTarget=""M1"" AllowedInSlots=""1..2""/><ModuleItemRef ModuleItemTarget=""M2"" AllowedInSlots=""2 4""/></UseableModules>" &
+            "<UseableModules><ModuleItemRef ModuleItemTarget=""M1"" AllowedInSlots=""1..2""/><ModuleItemRef ModuleItemTarget=""M2"" AllowedInSlots=""2 4..5""/></UseableModules>" &
             "<Graphics><GraphicItemRef Type=""DeviceSymbol"" GraphicItemTarget=""G1""/></Graphics></DeviceAccessPointItem></DeviceAccessPointList>" &
             "<ModuleList><ModuleItem ID=""M1"" ModuleIdentNumber=""0x00000011""><ModuleInfo><Name TextId=""T_M1""/></ModuleInfo>" &
             "<VirtualSubmoduleList><VirtualSubmoduleItem><IOData><Input><DataItem Length=""4""/></Input></IOData></VirtualSubmoduleItem></VirtualSubmoduleList></ModuleItem>" &
@@ -51,7 +51,7 @@ Public Class TestGSD
         Assert.Equal("4 In", PN.GetModule(17).Name)
         Assert.Equal(2, CInt(PN.GetModule(18).NbOfOutputData))
         Dim Slots = PN.GetSlotDefinition()
-        Assert.Equal(New Integer() {1, 2, 4}, Slots.Select(Function(s) s.Slot).ToArray())
+        Assert.Equal(New Integer() {1, 2, 4, 5}, Slots.Select(Function(s) s.Slot).ToArray())
         Assert.Equal(New ULong() {17, 18}, Slots(1).Modules)
         Assert.Equal(New ULong() {18}, Slots(2).Modules)
     End Sub
@@ -73,5 +73,8 @@ Public Class TestGSD
         Assert.Equal(1, CInt(B.NbOfInputData))
         Assert.Null(S.GetModule(7).Name)
         Assert.False(S.Import("", "", False))
+        ' a block without its end line, and an in/out module with one length byte, are refused
+        Assert.False(S.Import(TestIODD.TempFile("cut.gsd", "Module = ""Port A"" 0x50, 0x01" & vbCrLf & "7" & vbCrLf), "", False))
+        Assert.False(S.Import(TestIODD.TempFile("short.gsd", "Module = ""Port C"" 0xC0, 0x41" & vbCrLf & "7" & vbCrLf & "EndModule" & vbCrLf), "", False))
     End Sub
 End Class

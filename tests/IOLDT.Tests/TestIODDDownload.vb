@@ -17,6 +17,9 @@ Public Class TestIODDDownload
             Try
                 Service.StandardOutput.ReadLine()     ' it answers once it has said where
                 clsIOLWebDatabase.ServiceAddress = "http://127.0.0.1:" & Port & "/api/"
+                Dim Found() As clsIOLWebDatabase.clsWEBDevice = Nothing
+                Assert.Equal(1, New clsIOLWebDatabase().GetDevices(1000, 4097, "", Found))
+                Assert.Equal("V1.0", Found(0).versionString)
                 Dim Archive As String = IO.Path.Combine(Folder, "Temp.zip")
                 Assert.Equal(1, New clsIOLWebDatabase().LoadIODDArchive(1000, 4097, False, False, Archive))
                 Using Zip = IO.Compression.ZipFile.OpenRead(Archive)

@@ -56,6 +56,21 @@ Public Class TestMainWindow
         View.open(D, Device_Interface.eUserRole.Specialist, "en", "en", Nothing)
         Assert.False(View.TC.TabPages.ContainsKey("TPProcessData"))
         Assert.True(View.TC.TabPages.ContainsKey("TPParameter"))
+        ' a changed value, and an index too large for a number in the Generic tab
+        View.ConditionChanged(64, 0, False)
+        View.UcGeneric1.tbWriteIndex.Text = "99999999999"
+        Assert.Equal("0", View.UcGeneric1.tbWriteIndex.Text)
+    End Sub
+
+    <Fact>
+    Public Sub CollapsedHeaderHidesOnlyItsOwnGroup()
+        Dim Table As New ucStructuredTable
+        Table.open(Nothing, False, Nothing, Nothing, Nothing)
+        For Each Level In {0, 1, 2, 1, 2}
+            Table.AddRow(New ucStructuredTable.clsRow(Nothing) With {.HeaderName = "H", .Level = Level, .isHeader = True})
+        Next
+        Table.PutCollapsedRows({1})
+        Assert.Equal({True, True, False, True, True}, Table.DGV.Rows.Cast(Of DataGridViewRow).Select(Function(R) R.Visible).ToArray)
     End Sub
 
     <Fact>
@@ -96,6 +111,12 @@ Public Class TestMainWindow
         Grid.EndEdit()
         Dim Device = clsSimulation.Masters(0).Ports(0).Device
         Assert.True(TestMasterView.Until(Function() Device.Store("64.0").SequenceEqual({0, 200})))
+        ' opened offline, the view hides the device commands; opened again online, as a changed
+        ' process data layout does, it shows them
+        Dim View As ucDevice = Views(Of ucDevice)("TPDevice")
+        Assert.False(View.UcCommon1.cmdOperate.Visible)
+        View.open(D, Device_Interface.eUserRole.Specialist, "en", "en", Nothing)
+        Assert.True(View.UcCommon1.cmdOperate.Visible)
         Closer.Dispose()
         Main.Close()
     End Sub

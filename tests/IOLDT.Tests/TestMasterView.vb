@@ -98,6 +98,10 @@ Public Class TestMasterView
         Show()
         Assert.Equal("2", View.tb_DPDL_I.Text)
         Assert.Equal("1", View.tb_DPDL_O.Text)
+        ' a negative SA is taken as 0
+        View.tb_SA.Text = "-5"
+        Raise(View.tb_SA, "OnLeave", EventArgs.Empty)
+        Assert.Equal("0", View.tb_SA.Text)
     End Sub
 
     <Fact>

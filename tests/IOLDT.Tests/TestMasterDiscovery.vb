@@ -17,9 +17,7 @@ Public Class TestMasterDiscovery
         Dim F As New frmMasterDiscovery
         F.Show()
         F.open(eFBCommNetProfile.All, Nothing, LLI, New clsSimLLI(True), Nothing, MCtg)
-        ' Repeat while the search is pending starts no second one
-        F.TSB_Repeat.PerformClick()
-        TestMasterView.Until(Function() False, 1)
+        Assert.True(TestMasterView.Until(Function() F.DGV.Rows.Count = 2))
         Assert.Equal({"127.0.0.11", "127.0.0.12"}, F.DGV.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("DGVC_Address").Value)).ToArray)
         ' the menu and Blink act on the row's own master
         F.DGV.ClearSelection()

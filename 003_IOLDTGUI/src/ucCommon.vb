@@ -58,11 +58,7 @@ Public Class ucCommon
 
                 '● connection and Commands
                 If IsNothing(.VariantConnection) <> True Then
-                    If IsNothing(.VariantConnection.ConnectionSymbolImg) <> True Then
-                        Me.PBConnection.Image = .VariantConnection.ConnectionSymbolImg
-                    Else
-                        Me.PBConnection.Image = Nothing
-                    End If
+                    Me.PBConnection.Image = .VariantConnection.ConnectionSymbolImg
                     Me.tbConnectionDescription.Text = .VariantConnection.Description
                     Dim wiring As clsDeviceType.clsConnection = .VariantConnection
                     ' Clearing first keeps the previous device's wires from staying in the grid

@@ -698,7 +698,6 @@ Public Class clsIODD
         AssociatedFiles(0).errorcode = clsErr.Code.NoError
 
         Dim iPara, iSp, i, j, iIdx As Integer
-        Dim iTemp As Integer
 
         sPath = "IODevice"
         If all Then xmlnsxsi = xLib.XmlGetValue(sXMLIODD, sPath, "xmlns:xsi")
@@ -874,10 +873,9 @@ Public Class clsIODD
             iAnz = xLib.XmlGetNumberOfElements(sXMLIODD, sPath)
             For iCuSp = 0 To iAnz - 1
                 ReDim Preserve ProfileBody.DeviceFunction.VariableCollection.StdVariableRef(iCuSp)
-                iTemp = iCuSp
                 sPath = "IODevice\ProfileBody\DeviceFunction\VariableCollection" & _
                     "\StdVariableRef(" & iCuSp & ")"
-                With ProfileBody.DeviceFunction.VariableCollection.StdVariableRef(iTemp)
+                With ProfileBody.DeviceFunction.VariableCollection.StdVariableRef(iCuSp)
                     .id = xLib.XmlGetValue(sXMLIODD, sPath, "id")
                     .defaultValue = xLib.XmlGetValue(sXMLIODD, sPath, "defaultValue")
                     .fixedLengthRestriction = xLib.XmlGetValue(sXMLIODD, sPath, "fixedLengthRestriction")
@@ -945,10 +943,9 @@ Public Class clsIODD
             iAnz0 = xLib.XmlGetNumberOfElements(sXMLIODD, sPath)
             For iPara = 0 To iAnz0 - 1
                 ReDim Preserve ProfileBody.DeviceFunction.VariableCollection.Variable(iPara)
-                iIdx = iPara
                 sPath = "IODevice\ProfileBody\DeviceFunction\VariableCollection" & _
                     "\Variable(" & iPara & ")"
-                With ProfileBody.DeviceFunction.VariableCollection.Variable(iIdx)
+                With ProfileBody.DeviceFunction.VariableCollection.Variable(iPara)
                     .id = xLib.XmlGetValue(sXMLIODD, sPath, "id")
                     ' Val returns a Double. Narrowing it to UShort throws OverflowException for
                     ' negative values or values above 65535. A missing attribute gives 0.
@@ -997,8 +994,7 @@ Public Class clsIODD
                 ReDim Preserve ProfileBody.DeviceFunction.ErrorTypeCollection.ErrorType(iSp)
                 sPath = "IODevice\ProfileBody\DeviceFunction\ErrorTypeCollection" & _
                     "\ErrorType(" & iSp & ")"
-                iTemp = iSp
-                With ProfileBody.DeviceFunction.ErrorTypeCollection.ErrorType(iTemp)
+                With ProfileBody.DeviceFunction.ErrorTypeCollection.ErrorType(iSp)
                     .additionalCode = Val(xLib.XmlGetValue(sXMLIODD, sPath, "additionalCode"))
                     .Name.textId = xLib.XmlGetValue(sXMLIODD, sPath & "\Name", "textId")
                     .Description.textId = xLib.XmlGetValue(sXMLIODD, sPath & "\Description", "textId")
@@ -1012,8 +1008,7 @@ Public Class clsIODD
                 ReDim Preserve ProfileBody.DeviceFunction.ErrorTypeCollection.StdErrorTypeRef(iPara)
                 sPath = "IODevice\ProfileBody\DeviceFunction\ErrorTypeCollection" & _
                     "\StdErrorTypeRef(" & iPara & ")"
-                iSp = iPara
-                With ProfileBody.DeviceFunction.ErrorTypeCollection.StdErrorTypeRef(iSp)
+                With ProfileBody.DeviceFunction.ErrorTypeCollection.StdErrorTypeRef(iPara)
                     .additionalCode = Val(xLib.XmlGetValue(sXMLIODD, sPath, "additionalCode"))
                 End With
             Next
@@ -1025,8 +1020,7 @@ Public Class clsIODD
                 ReDim Preserve ProfileBody.DeviceFunction.EventCollection._Event(iPara)
                 sPath = "IODevice\ProfileBody\DeviceFunction\EventCollection" & _
                     "\Event(" & iPara & ")"
-                iSp = iPara
-                With ProfileBody.DeviceFunction.EventCollection._Event(iSp)
+                With ProfileBody.DeviceFunction.EventCollection._Event(iPara)
                     .code = Val(xLib.XmlGetValue(sXMLIODD, sPath, "code"))
                     .type = xLib.XmlGetValue(sXMLIODD, sPath, "type")
                     .mode = xLib.XmlGetValue(sXMLIODD, sPath, "mode")
@@ -1044,8 +1038,7 @@ Public Class clsIODD
                 ReDim Preserve ProfileBody.DeviceFunction.EventCollection.StdEventRef(iPara)
                 sPath = "IODevice\ProfileBody\DeviceFunction\EventCollection" & _
                     "\StdEventRef(" & iPara & ")"
-                iSp = iPara
-                With ProfileBody.DeviceFunction.EventCollection.StdEventRef(iSp)
+                With ProfileBody.DeviceFunction.EventCollection.StdEventRef(iPara)
                     .code = Val(xLib.XmlGetValue(sXMLIODD, sPath, "code"))
                 End With
             Next
@@ -1059,8 +1052,7 @@ Public Class clsIODD
                 ReDim Preserve ProfileBody.DeviceFunction.ProcessDataCollection(iSp)
                 sPath = "IODevice\ProfileBody\DeviceFunction\ProcessDataCollection" & _
                     "\ProcessData(" & iSp & ")"
-                iTemp = iSp
-                With ProfileBody.DeviceFunction.ProcessDataCollection(iTemp)
+                With ProfileBody.DeviceFunction.ProcessDataCollection(iSp)
                     .id = xLib.XmlGetValue(sXMLIODD, sPath, "id")
                     ' ReadIODDCondition marks the variable that the condition names. It can only
                     ' find entries already loaded, so the whole VariableCollection must be read
@@ -1095,8 +1087,7 @@ Public Class clsIODD
                 ReDim Preserve ProfileBody.DeviceFunction.UserInterface.ProcessDataRefCollection(iSp)
                 sPath = "IODevice\ProfileBody\DeviceFunction\UserInterface" & _
                    "\ProcessDataRefCollection\ProcessDataRef(" & iSp & ")"
-                iTemp = iSp
-                With ProfileBody.DeviceFunction.UserInterface.ProcessDataRefCollection(iTemp)
+                With ProfileBody.DeviceFunction.UserInterface.ProcessDataRefCollection(iSp)
                     .processDataId = xLib.XmlGetValue(sXMLIODD, sPath, "processDataId")
 
 
@@ -1143,7 +1134,7 @@ Public Class clsIODD
 
                     EinlesenOK = ReadIODDVariableRefs(sXMLIODD, sPath, .VariableRef)
                     EinlesenOK = ReadIODDMenuRefs(sXMLIODD, sPath, .MenuRef)
-                    EinlesenOK = ReadIODDUIRecordItemRefs(sXMLIODD, sPath, .RecordItemRef)
+                    EinlesenOK = ReadIODDRecordItemRefs(sXMLIODD, sPath, .RecordItemRef)
                     ' UIRef repeats the three kinds read above as one list sorted by position.
                     ' ReadIODDMenuRefs and the MenuRef part of UIRef both run ReadIODDCondition
                     ' for the same conditions.
@@ -1574,21 +1565,20 @@ Public Class clsIODD
         ByVal Path As String, ByRef RecordItemInfo() As s_RecordItemInfo) As Boolean
         ' Path must already end in the element name, for example "...\RecordItemInfo". The index
         ' is appended per item. ReadIODDRecordItemInfos below appends the name itself.
-        Dim iCounter As Integer, anzahl As Integer
+        Dim i As Integer, anzahl As Integer
 
         anzahl = xLib.XmlGetNumberOfElements(sIODD, Path)
-        For iCounter = 0 To anzahl - 1
-            ReDim Preserve RecordItemInfo(iCounter)
-            Dim i As Integer = iCounter
+        For i = 0 To anzahl - 1
+            ReDim Preserve RecordItemInfo(i)
             RecordItemInfo(i).subindex = _
-                Val(xLib.XmlGetValue(sIODD, Path & "(" & iCounter & ")", "subindex"))
+                Val(xLib.XmlGetValue(sIODD, Path & "(" & i & ")", "subindex"))
             RecordItemInfo(i).defaultValue = _
-                xLib.XmlGetValue(sIODD, Path & "(" & iCounter & ")", "defaultValue")
+                xLib.XmlGetValue(sIODD, Path & "(" & i & ")", "defaultValue")
             RecordItemInfo(i).excludedFromDataStorage = _
-                xLib.StrToBool(xLib.XmlGetValue(sIODD, Path & "(" & iCounter & ")", _
+                xLib.StrToBool(xLib.XmlGetValue(sIODD, Path & "(" & i & ")", _
                 "excludedFromDataStorage"), False)
             RecordItemInfo(i).modifiesOtherVariables = _
-                xLib.StrToBool(xLib.XmlGetValue(sIODD, Path & "(" & iCounter & ")", _
+                xLib.StrToBool(xLib.XmlGetValue(sIODD, Path & "(" & i & ")", _
                 "modifiesOtherVariables"), False)
         Next
 
@@ -1712,14 +1702,13 @@ Public Class clsIODD
         ByRef RecordItem() As s_RecordItem) As Boolean
 
         Dim Pfad As String
-        Dim iCounter, anzahl As Integer
+        Dim i, anzahl As Integer
 
         Pfad = Path & "\RecordItem"
         anzahl = xLib.XmlGetNumberOfElements(sIODD, Pfad)
-        For iCounter = 0 To anzahl - 1
-            ReDim Preserve RecordItem(iCounter)
-            Pfad = Path & "\RecordItem(" & iCounter & ")"
-            Dim i As Integer = iCounter
+        For i = 0 To anzahl - 1
+            ReDim Preserve RecordItem(i)
+            Pfad = Path & "\RecordItem(" & i & ")"
             RecordItem(i).subindex = _
                 Val(xLib.XmlGetValue(sIODD, Pfad, "subindex"))
             RecordItem(i).bitOffset = _
@@ -1787,14 +1776,13 @@ Public Class clsIODD
         ByRef StdRecordItemRef() As s_StdRecordItemRef) As Boolean
 
         Dim Pfad As String
-        Dim iCounter, anzahl As Integer
+        Dim i, anzahl As Integer
 
         Pfad = Path & "\StdRecordItemRef"
         anzahl = xLib.XmlGetNumberOfElements(sIODD, Pfad)
-        For iCounter = 0 To anzahl - 1
-            ReDim Preserve StdRecordItemRef(iCounter)
-            Pfad = Path & "\StdRecordItemRef(" & iCounter & ")"
-            Dim i As Integer = iCounter
+        For i = 0 To anzahl - 1
+            ReDim Preserve StdRecordItemRef(i)
+            Pfad = Path & "\StdRecordItemRef(" & i & ")"
             StdRecordItemRef(i).defaultValue = _
                 xLib.XmlGetValue(sIODD, Pfad, "defaultValue")
             StdRecordItemRef(i).subindex = _
@@ -1970,14 +1958,13 @@ Public Class clsIODD
     ''' </summary>
     Private Function ReadIODDVariableRefs(ByRef sIODD As String, ByVal Path As String, ByRef UIVariableRef() As s_UIVariableRef) As Boolean
         Dim Pfad As String
-        Dim iCounter, anzahl As Integer
+        Dim i, anzahl As Integer
 
         Pfad = Path & "\VariableRef"
         anzahl = xLib.XmlGetNumberOfElements(sIODD, Pfad)
-        For iCounter = 0 To anzahl - 1
-            ReDim Preserve UIVariableRef(iCounter)
-            Pfad = Path & "\VariableRef(" & iCounter & ")"
-            Dim i As Integer = iCounter
+        For i = 0 To anzahl - 1
+            ReDim Preserve UIVariableRef(i)
+            Pfad = Path & "\VariableRef(" & i & ")"
             UIVariableRef(i).gradient = xLib.XmlGetValue(sIODD, Pfad, "gradient")
             UIVariableRef(i).offset = xLib.XmlGetValue(sIODD, Pfad, "offset")
             UIVariableRef(i).unitCode = xLib.XmlGetValue(sIODD, Pfad, "unitCode")
@@ -1993,16 +1980,15 @@ Public Class clsIODD
 
         Return True
     End Function
-    Private Function ReadIODDUIRecordItemRefs(ByRef sIODD As String, ByVal Path As String, ByRef UIRecordItemRef() As s_UIRecordItemRef) As Boolean
+    Private Function ReadIODDRecordItemRefs(ByRef sIODD As String, ByVal Path As String, ByRef UIRecordItemRef() As s_UIRecordItemRef) As Boolean
         Dim Pfad As String
-        Dim iCounter, anzahl As Integer
+        Dim i, anzahl As Integer
 
         Pfad = Path & "\RecordItemRef"
         anzahl = xLib.XmlGetNumberOfElements(sIODD, Pfad)
-        For iCounter = 0 To anzahl - 1
-            ReDim Preserve UIRecordItemRef(iCounter)
-            Pfad = Path & "\RecordItemRef(" & iCounter & ")"
-            Dim i As Integer = iCounter
+        For i = 0 To anzahl - 1
+            ReDim Preserve UIRecordItemRef(i)
+            Pfad = Path & "\RecordItemRef(" & i & ")"
             UIRecordItemRef(i).gradient = xLib.XmlGetValue(sIODD, Pfad, "gradient")
             UIRecordItemRef(i).offset = xLib.XmlGetValue(sIODD, Pfad, "offset")
             UIRecordItemRef(i).unitCode = xLib.XmlGetValue(sIODD, Pfad, "unitCode")
@@ -2022,14 +2008,13 @@ Public Class clsIODD
     ''' </summary>
     Private Function ReadIODDMenuRefs(ByRef sIODD As String, ByVal Path As String, ByRef MenuRef() As s_MenuRef) As Boolean
         Dim Pfad As String
-        Dim iCounter, anzahl As Integer
+        Dim i, anzahl As Integer
 
         Pfad = Path & "\MenuRef"
         anzahl = xLib.XmlGetNumberOfElements(sIODD, Pfad)
-        For iCounter = 0 To anzahl - 1
-            ReDim Preserve MenuRef(iCounter)
-            Pfad = Path & "\MenuRef(" & iCounter & ")"
-            Dim i As Integer = iCounter
+        For i = 0 To anzahl - 1
+            ReDim Preserve MenuRef(i)
+            Pfad = Path & "\MenuRef(" & i & ")"
             MenuRef(i).menuId = xLib.XmlGetValue(sIODD, Pfad, "menuId")
             ReadIODDCondition(sIODD, Pfad, MenuRef(i).Condition)
         Next
@@ -2045,8 +2030,8 @@ Public Class clsIODD
     Private Function ReadIODDUIRefs(ByRef sIODD As String, ByVal Path As String, ByRef UIRef() As s_UIRef) As Boolean
         ReDim UIRef(-1)
         ReadIODDUIVariableRefs(sIODD, Path, UIRef)
-        ReadIODDUIRecordItemRefs1(sIODD, Path, UIRef)
-        ReadIODDMenuRefs1(sIODD, Path, UIRef)
+        ReadIODDUIRecordItemRefs(sIODD, Path, UIRef)
+        ReadIODDUIMenuRefs(sIODD, Path, UIRef)
 
         If Not IsNothing(UIRef) Then
             ' The keys are Int64 because the seven appended digits outgrow Int32 quickly. From
@@ -2137,7 +2122,7 @@ Public Class clsIODD
 
         Return True
     End Function
-    Private Function ReadIODDUIRecordItemRefs1(ByRef sIODD As String, ByVal Path As String, ByRef UIRef() As s_UIRef) As Boolean
+    Private Function ReadIODDUIRecordItemRefs(ByRef sIODD As String, ByVal Path As String, ByRef UIRef() As s_UIRef) As Boolean
         Dim Pfad As String
         Dim iCounter, anzahl As Integer
 
@@ -2186,7 +2171,7 @@ Public Class clsIODD
 
         Return True
     End Function
-    Private Function ReadIODDMenuRefs1(ByRef sIODD As String, ByVal Path As String, ByRef UIRef() As s_UIRef) As Boolean
+    Private Function ReadIODDUIMenuRefs(ByRef sIODD As String, ByVal Path As String, ByRef UIRef() As s_UIRef) As Boolean
         Dim Pfad As String
         Dim iCounter, anzahl As Integer
 
@@ -2196,7 +2181,7 @@ Public Class clsIODD
             ReDim Preserve UIRef(UIRef.Length)
             Pfad = Path & "\MenuRef(" & iCounter & ")"
             Dim i As Integer = UIRef.Length - 1
-            Dim sPathMenu1 As String, iMenu1 As Integer
+            Dim sPathMenu As String, iMenu As Integer
             UIRef(i).type = eUIRef.MenuRef
             UIRef(i).menuId = xLib.XmlGetValue(sIODD, Pfad, "menuId")
             ReadIODDCondition(sIODD, Pfad, UIRef(i).Condition)
@@ -2205,10 +2190,10 @@ Public Class clsIODD
             ' This always looks for "Menu(" in the path, because positions are only worked out for
             ' menus here. Zeile and Spalte come from the GLC text in the same way as for
             ' VariableRef.
-            iMenu1 = CInt(Val(Mid(Pfad, InStr(Pfad, "Menu(") + 5))) + 1
-            sPathMenu1 = xLib.GLC(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:UserInterface/iodd:MenuCollection/iodd:Menu[" & iMenu1 & "]/iodd:MenuRef[@menuId=""" & UIRef(i).menuId & """]", "", "", "")
-            UIRef(i).Zeile = Val(Mid(sPathMenu1, 6))
-            UIRef(i).Spalte = Val(Mid(sPathMenu1, InStr(sPathMenu1, "column") + 7))
+            iMenu = CInt(Val(Mid(Pfad, InStr(Pfad, "Menu(") + 5))) + 1
+            sPathMenu = xLib.GLC(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:UserInterface/iodd:MenuCollection/iodd:Menu[" & iMenu & "]/iodd:MenuRef[@menuId=""" & UIRef(i).menuId & """]", "", "", "")
+            UIRef(i).Zeile = Val(Mid(sPathMenu, 6))
+            UIRef(i).Spalte = Val(Mid(sPathMenu, InStr(sPathMenu, "column") + 7))
         Next
 
         Return True

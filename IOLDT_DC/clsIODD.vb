@@ -2094,18 +2094,18 @@ Public Class clsIODD
                         ' In V1.0 files buttonValue is an attribute of VariableRef itself. In V1.1
                         ' files it sits on a Button child, so the lookup filters on that child.
                         ' The revision comes from the IODD namespace.
-                        sPathMenu = xLib.GLC(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:UserInterface/iodd:MenuCollection/iodd:Menu[" & iMenu & "]/iodd:VariableRef[@variableId=""" & UIRef(i).variableId & """]", "buttonValue", UIRef(i).buttonValue, "")
+                        sPathMenu = xLib.GetLineColumn(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:UserInterface/iodd:MenuCollection/iodd:Menu[" & iMenu & "]/iodd:VariableRef[@variableId=""" & UIRef(i).variableId & """]", "buttonValue", UIRef(i).buttonValue, "")
                     Else
-                        sPathMenu = xLib.GLC(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:UserInterface/iodd:MenuCollection/iodd:Menu[" & iMenu & "]/iodd:VariableRef[@variableId=""" & UIRef(i).variableId & """]/iodd:Button[@buttonValue=""" & UIRef(i).buttonValue & """]", "", "", "")
+                        sPathMenu = xLib.GetLineColumn(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:UserInterface/iodd:MenuCollection/iodd:Menu[" & iMenu & "]/iodd:VariableRef[@variableId=""" & UIRef(i).variableId & """]/iodd:Button[@buttonValue=""" & UIRef(i).buttonValue & """]", "", "", "")
                     End If
 
                 ElseIf UIRef(i).unitCode <> "" Then
-                    sPathMenu = xLib.GLC(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:UserInterface/iodd:MenuCollection/iodd:Menu[" & iMenu & "]/iodd:VariableRef[@variableId=""" & UIRef(i).variableId & """]", "unitCode", UIRef(i).unitCode, "")
+                    sPathMenu = xLib.GetLineColumn(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:UserInterface/iodd:MenuCollection/iodd:Menu[" & iMenu & "]/iodd:VariableRef[@variableId=""" & UIRef(i).variableId & """]", "unitCode", UIRef(i).unitCode, "")
                 Else
-                    sPathMenu = xLib.GLC(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:UserInterface/iodd:MenuCollection/iodd:Menu[" & iMenu & "]/iodd:VariableRef[@variableId=""" & UIRef(i).variableId & """]", "", "", "")
+                    sPathMenu = xLib.GetLineColumn(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:UserInterface/iodd:MenuCollection/iodd:Menu[" & iMenu & "]/iodd:VariableRef[@variableId=""" & UIRef(i).variableId & """]", "", "", "")
                 End If
                 ' Val reads only the leading number. Zeile is taken from the sixth character of
-                ' the text xLib.GLC returns. Spalte is taken from the seventh character after the
+                ' the text xLib.GetLineColumn returns. Spalte is taken from the seventh character after the
                 ' first "column". Zeile and Spalte are both preset to 0 above.
                 UIRef(i).Zeile = Val(Mid(sPathMenu, 6))
                 UIRef(i).Spalte = Val(Mid(sPathMenu, InStr(sPathMenu, "column") + 7))
@@ -2114,7 +2114,7 @@ Public Class clsIODD
                 ' position is the number after "Event(" plus one, for the same 1-based reason as
                 ' for menus.
                 iEvent = CInt(Val(Mid(Pfad, InStr(Pfad, "Event(") + 6))) + 1
-                sPathEvent = xLib.GLC(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:EventCollection/iodd:Event[" & iEvent & "]/iodd:VariableRef[@variableId=""" & UIRef(i).variableId & """]", "", "", "")
+                sPathEvent = xLib.GetLineColumn(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:EventCollection/iodd:Event[" & iEvent & "]/iodd:VariableRef[@variableId=""" & UIRef(i).variableId & """]", "", "", "")
                 UIRef(i).Zeile = Val(Mid(sPathEvent, 6))
                 UIRef(i).Spalte = Val(Mid(sPathEvent, InStr(sPathEvent, "column") + 7))
             End If
@@ -2153,17 +2153,17 @@ Public Class clsIODD
                 ' variableId, subindex and buttonValue go into the XPath between double quotes. A
                 ' value containing a double quote would change the expression.
                 If UIRef(i).buttonValue <> "" Then
-                    sPathMenu = xLib.GLC(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:UserInterface/iodd:MenuCollection/iodd:Menu[" & iMenu & "]/iodd:RecordItemRef[@variableId=""" & UIRef(i).variableId & """and @subindex=""" & UIRef(i).subindex & """]", "buttonValue", UIRef(i).buttonValue, "")
+                    sPathMenu = xLib.GetLineColumn(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:UserInterface/iodd:MenuCollection/iodd:Menu[" & iMenu & "]/iodd:RecordItemRef[@variableId=""" & UIRef(i).variableId & """and @subindex=""" & UIRef(i).subindex & """]", "buttonValue", UIRef(i).buttonValue, "")
                 ElseIf UIRef(i).unitCode <> "" Then
-                    sPathMenu = xLib.GLC(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:UserInterface/iodd:MenuCollection/iodd:Menu[" & iMenu & "]/iodd:RecordItemRef[@variableId=""" & UIRef(i).variableId & """and @subindex=""" & UIRef(i).subindex & """]", "unitCode", UIRef(i).unitCode, "")
+                    sPathMenu = xLib.GetLineColumn(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:UserInterface/iodd:MenuCollection/iodd:Menu[" & iMenu & "]/iodd:RecordItemRef[@variableId=""" & UIRef(i).variableId & """and @subindex=""" & UIRef(i).subindex & """]", "unitCode", UIRef(i).unitCode, "")
                 Else
-                    sPathMenu = xLib.GLC(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:UserInterface/iodd:MenuCollection/iodd:Menu[" & iMenu & "]/iodd:RecordItemRef[@variableId=""" & UIRef(i).variableId & """and @subindex=""" & UIRef(i).subindex & """]", "", "", "")
+                    sPathMenu = xLib.GetLineColumn(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:UserInterface/iodd:MenuCollection/iodd:Menu[" & iMenu & "]/iodd:RecordItemRef[@variableId=""" & UIRef(i).variableId & """and @subindex=""" & UIRef(i).subindex & """]", "", "", "")
                 End If
                 UIRef(i).Zeile = Val(Mid(sPathMenu, 6))
                 UIRef(i).Spalte = Val(Mid(sPathMenu, InStr(sPathMenu, "column") + 7))
             Else
                 iEvent = CInt(Val(Mid(Pfad, InStr(Pfad, "Event(") + 6))) + 1
-                sPathEvent = xLib.GLC(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:EventCollection/iodd:Event[" & iEvent & "]/iodd:RecordItemRef[@variableId=""" & UIRef(i).variableId & """and @subindex=""" & UIRef(i).subindex & """]", "", "", "")
+                sPathEvent = xLib.GetLineColumn(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:EventCollection/iodd:Event[" & iEvent & "]/iodd:RecordItemRef[@variableId=""" & UIRef(i).variableId & """and @subindex=""" & UIRef(i).subindex & """]", "", "", "")
                 UIRef(i).Zeile = Val(Mid(sPathEvent, 6))
                 UIRef(i).Spalte = Val(Mid(sPathEvent, InStr(sPathEvent, "column") + 7))
             End If
@@ -2188,10 +2188,10 @@ Public Class clsIODD
             UIRef(i).Zeile = 0
             UIRef(i).Spalte = 0
             ' This always looks for "Menu(" in the path, because positions are only worked out for
-            ' menus here. Zeile and Spalte come from the GLC text in the same way as for
+            ' menus here. Zeile and Spalte come from the GetLineColumn text in the same way as for
             ' VariableRef.
             iMenu = CInt(Val(Mid(Pfad, InStr(Pfad, "Menu(") + 5))) + 1
-            sPathMenu = xLib.GLC(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:UserInterface/iodd:MenuCollection/iodd:Menu[" & iMenu & "]/iodd:MenuRef[@menuId=""" & UIRef(i).menuId & """]", "", "", "")
+            sPathMenu = xLib.GetLineColumn(sIODD, "/iodd:IODevice/iodd:ProfileBody/iodd:DeviceFunction/iodd:UserInterface/iodd:MenuCollection/iodd:Menu[" & iMenu & "]/iodd:MenuRef[@menuId=""" & UIRef(i).menuId & """]", "", "", "")
             UIRef(i).Zeile = Val(Mid(sPathMenu, 6))
             UIRef(i).Spalte = Val(Mid(sPathMenu, InStr(sPathMenu, "column") + 7))
         Next

@@ -205,10 +205,10 @@ Public Class clsText
     Public Sub SetLanguage(ByRef Container As Windows.Forms.Control)
         ' Ids start with the container's Name, e.g. button btnOk on form frmMain gives
         ' "frmMain.btnOk.text".
-        SetLanguage1(Container, Container.Name)
+        SetLanguageControl(Container, Container.Name)
     End Sub
 
-    Private Sub SetLanguage1(ByRef Container As Windows.Forms.Control, ByVal Prefix As String)
+    Private Sub SetLanguageControl(ByRef Container As Windows.Forms.Control, ByVal Prefix As String)
         Dim Id As String
         Dim Txt As String
         Dim NewTxt As String
@@ -256,7 +256,7 @@ Public Class clsText
                 If TBName = "frmMain.TC" Then
                     'Restrict : nothing
                 Else
-                    SetLanguage1(TB, TBName)
+                    SetLanguageControl(TB, TBName)
                 End If
             End If
         Next

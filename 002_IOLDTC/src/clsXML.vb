@@ -167,36 +167,36 @@ Public Class clsXML
         ' Tries the four root element names in turn and accepts only the three namespace URIs
         ' listed below; any other value gives "". Because it goes through XmlGetValue, the cache
         ' is replaced by XMLstr.
-        GetNameSpaceIODD = GetNameSpaceIODD1("IODevice", XMLstr)
+        GetNameSpaceIODD = GetNameSpaceIODDOfRoot("IODevice", XMLstr)
         If GetNameSpaceIODD <> "" Then Exit Function
 
-        GetNameSpaceIODD = GetNameSpaceIODD1("ExternalTextDocument", XMLstr)
+        GetNameSpaceIODD = GetNameSpaceIODDOfRoot("ExternalTextDocument", XMLstr)
         If GetNameSpaceIODD <> "" Then Exit Function
 
-        GetNameSpaceIODD = GetNameSpaceIODD1("IODDStandardDefinitions", XMLstr)
+        GetNameSpaceIODD = GetNameSpaceIODDOfRoot("IODDStandardDefinitions", XMLstr)
         If GetNameSpaceIODD <> "" Then Exit Function
 
-        GetNameSpaceIODD = GetNameSpaceIODD1("IODDStandardUnitDefinitions", XMLstr)
+        GetNameSpaceIODD = GetNameSpaceIODDOfRoot("IODDStandardUnitDefinitions", XMLstr)
         If GetNameSpaceIODD <> "" Then Exit Function
 
         Return ""
     End Function
 
-    Private Function GetNameSpaceIODD1(ByVal Path As String, _
+    Private Function GetNameSpaceIODDOfRoot(ByVal Path As String, _
                                        ByRef XMLstr As String) As String
-        Dim NameSpace1 As String
+        Dim xmlns As String
 
-        NameSpace1 = XmlGetValue(XMLstr, Path, "xmlns")
-        If NameSpace1 = "http://www.io-link.com/IODD/2008/03" Then Return "http://www.io-link.com/IODD/2008/03"
-        If NameSpace1 = "http://www.io-link.com/IODD/2009/11" Then Return "http://www.io-link.com/IODD/2009/11"
-        If NameSpace1 = "http://www.io-link.com/IODD/2010/10" Then Return "http://www.io-link.com/IODD/2010/10"
+        xmlns = XmlGetValue(XMLstr, Path, "xmlns")
+        If xmlns = "http://www.io-link.com/IODD/2008/03" Then Return "http://www.io-link.com/IODD/2008/03"
+        If xmlns = "http://www.io-link.com/IODD/2009/11" Then Return "http://www.io-link.com/IODD/2009/11"
+        If xmlns = "http://www.io-link.com/IODD/2010/10" Then Return "http://www.io-link.com/IODD/2010/10"
         Return ""
     End Function
 
     '-----------------------------------------------------------------------------------------------
     'Ermittelt den Attribute-Wert eines XPath-Pfades
     '-----------------------------------------------------------------------------------------------
-    Public Function GLC(ByRef XMLstr As String, _
+    Public Function GetLineColumn(ByRef XMLstr As String, _
                        ByVal XMLpath As String, _
                        ByVal WhereAttr As String, _
                        ByVal WhereAttrValue As String, _
@@ -204,7 +204,7 @@ Public Class clsXML
         ' Builds the "line L column C : " prefix for validation messages. It returns "no line info
         ' : " when the XML does not parse, the XPath is invalid or nothing is selected. XMLpath
         ' must use the prefix "iodd", which is bound to the detected namespace.
-        Dim NameSpaceIODD1 As String = GetNameSpaceIODD(XMLstr)
+        Dim NameSpaceIODD As String = GetNameSpaceIODD(XMLstr)
         Dim RedR As System.IO.TextReader = Nothing
         Dim RedI As System.Xml.XPath.XPathDocument = Nothing
         Dim NavigateX As System.Xml.XPath.XPathNavigator
@@ -226,7 +226,7 @@ Public Class clsXML
         NavigateX = RedI.CreateNavigator()
 
         MngrX = New System.Xml.XmlNamespaceManager(New System.Xml.NameTable)
-        MngrX.AddNamespace("iodd", NameSpaceIODD1)
+        MngrX.AddNamespace("iodd", NameSpaceIODD)
         Try
             IterX = NavigateX.Select(XMLpath, MngrX)
         Catch ex As Exception
@@ -281,7 +281,7 @@ Public Class clsXML
     End Function
 
     ''' <summary>
-    ''' Selects nodes the same way as GLC and returns FindAttr of the first node whose WhereAttr
+    ''' Selects nodes the same way as GetLineColumn and returns FindAttr of the first node whose WhereAttr
     ''' equals WhereAttrValue. It returns "" when there is no match or FindAttr is empty. Parse and
     ''' XPath errors are not caught here.
     ''' </summary>
@@ -290,7 +290,7 @@ Public Class clsXML
                                       ByVal WhereAttr As String, _
                                       ByVal WhereAttrValue As String, _
                                       ByVal FindAttr As String) As String
-        Dim NameSpaceIODD1 As String = GetNameSpaceIODD(XMLstr)
+        Dim NameSpaceIODD As String = GetNameSpaceIODD(XMLstr)
         Dim RedR As System.IO.TextReader = New System.IO.StringReader(XMLstr)
         Dim RedI As New System.Xml.XPath.XPathDocument(New System.Xml.XmlTextReader(RedR) With {.XmlResolver = Nothing})
         Dim NavigateX As System.Xml.XPath.XPathNavigator = RedI.CreateNavigator()
@@ -298,7 +298,7 @@ Public Class clsXML
         Dim MngrX As New System.Xml.XmlNamespaceManager(New System.Xml.NameTable)
         Dim found As Boolean
 
-        MngrX.AddNamespace("iodd", NameSpaceIODD1)
+        MngrX.AddNamespace("iodd", NameSpaceIODD)
         IterX = NavigateX.Select(XMLpath, MngrX)
         found = False
         Do While IterX.MoveNext

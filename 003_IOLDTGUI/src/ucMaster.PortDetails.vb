@@ -148,7 +148,7 @@ Check_Length:
         End If
     End Sub
 
-    Private Sub tb_tb_UniqueId_Leave(sender As Object, e As EventArgs) Handles tb_UniqueId.Leave
+    Private Sub tb_UniqueId_Leave(sender As Object, e As EventArgs) Handles tb_UniqueId.Leave
         UniqueId_changed()
     End Sub
     Private Sub UniqueId_changed()
@@ -174,7 +174,7 @@ Check_Length:
         End If
     End Sub
 
-    Private Sub tb_tb_SA_Leave(sender As Object, e As EventArgs) Handles tb_SA.Leave
+    Private Sub tb_SA_Leave(sender As Object, e As EventArgs) Handles tb_SA.Leave
         SA_changed()
     End Sub
     Private Sub SA_changed()

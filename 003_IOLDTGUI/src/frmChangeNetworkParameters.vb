@@ -1,7 +1,6 @@
 Imports IOLDT_C.modCommon
 Imports IOLDT_CI
 Imports IOLDT_CI.CI
-Imports IOLDT_D.DataParameter
 Imports System.Windows.Forms
 
 Public Class frmChangeNetworkParameters

@@ -1,4 +1,3 @@
-Imports IOLDT_C.modCommon.Custom
 Imports IOLDT_DC
 Imports IOLDT_D.Device_Interface
 Imports IOLDT_GUI.ucStructuredTable

@@ -1,5 +1,4 @@
 Imports IOLDT_C.modCommon
-Imports IOLDT_C.modCommon.Custom.AddIn
 
 Public Class ucIODD
 

@@ -1,7 +1,6 @@
 Imports IOLDT_CI.CI.eError
 Imports System.Windows.Forms.VisualStyles.VisualStyleElement
 Imports System.ComponentModel
-Imports IOLDT_GUI.utilityLib
 Imports IOLDT_M.Master_Interface
 Imports IOLDT_D.Device_Interface
 

@@ -524,11 +524,11 @@ Public Class ucStructuredTable
                         End If
                     Case clsDeviceType.eVarType.PD_out
                         If ParComm() And WrongDevice = False And (D.MyMaster.MasterConfigStatus And 1) = 0 Then
-                            ' Cleared in DGV_CellEndEdit3 when the write is confirmed. Until then
+                            ' Cleared in DGV_CellEndEdit1 when the write is confirmed. Until then
                             ' the poll skips reading the outputs.
                             PDOutWriteRunning = True
                             Data = D.Instance(Rows(r).Value.index, Rows(r).Value.varType).Value.GetInstanceBytes
-                            D.DCI.IOL_WriteProcessDataOutputsReq(Data, AddressOf DGV_CellEndEdit3)
+                            D.DCI.IOL_WriteProcessDataOutputsReq(Data, AddressOf DGV_CellEndEdit1)
                         End If
                 End Select
             End If
@@ -614,7 +614,7 @@ Public Class ucStructuredTable
     End Function
 
     ' for Write Mode for the data class
-    Private Sub DGV_CellEndEdit3(ByVal Port As UInt32, ByRef err As CI.eError)
+    Private Sub DGV_CellEndEdit1(ByVal Port As UInt32, ByRef err As CI.eError)
         PDOutWriteRunning = False
     End Sub
 

@@ -142,11 +142,11 @@ Public Class clsGSDDP
        ''' Drops the first and last character when the value starts with a quote, assuming the
        ''' closing quote is last.
        ''' </summary>
-       Private Function AZTrim(ByVal Wert As String) As String
+       Private Function TrimQuotes(ByVal Wert As String) As String
 
            'remove " at the Begin and End of the string
 
-           If Mid(Wert, 1, 1) = CStr(CChar("""")) Then Wert = Mid(Wert, 2, Wert.Length - 2)
+           If Mid(Wert, 1, 1) = QM Then Wert = Mid(Wert, 2, Wert.Length - 2)
 
            Return Wert
 
@@ -309,20 +309,20 @@ Public Class clsGSDDP
                    'aName:
                    '-> First Char = "
 
-                   If Not Mid(aValue, 1, 1) = CStr(Chr(34)) Then
+                   If Not Mid(aValue, 1, 1) = QM Then
                        Return False
                    Else
                        aValue = Mid(aValue, 2, aValue.Length) ' Remove first char
                    End If
 
                    'aName = Delete to "
-                   aName = Left(aValue, InStr(aValue, CStr(Chr(34))) - 1)
-                   aValue = Mid(aValue, InStr(aValue, CStr(Chr(34))) + 1, aValue.Length).Trim(" ")
+                   aName = Left(aValue, InStr(aValue, QM) - 1)
+                   aValue = Mid(aValue, InStr(aValue, QM) + 1, aValue.Length).Trim(" ")
 
                    'aModuleReference
                    'delete to blanc
-                   aModuleReference = Left(aValue, InStr(aValue, CStr(" ")) - 1)
-                   aValue = Mid(aValue, InStr(aValue, CStr(" ")) + 1, aValue.Length).Trim(" ")
+                   aModuleReference = Left(aValue, InStr(aValue, " ") - 1)
+                   aValue = Mid(aValue, InStr(aValue, " ") + 1, aValue.Length).Trim(" ")
 
                    'aModules
                    'delete to blanc
@@ -385,12 +385,12 @@ Public Class clsGSDPN
            ' name ending in "xml" passes.
            If LCase(Right$(GSD, 3)) <> "xml" Then Return False
 
-           Return Import1(GSD, ModulID)
+           Return ImportGSDML(GSD, ModulID)
 
        End Function
 
 
-       Private Function Import1(ByVal GSD As String, ByVal ModulID As String) As Boolean
+       Private Function ImportGSDML(ByVal GSD As String, ByVal ModulID As String) As Boolean
 
            If Dir(GSD) = "" Or GSD = "" Then Return False
 

@@ -697,7 +697,7 @@ Public Class clsIODD
         AssociatedFiles(0).Name = GetFile(IODDFileName)
         AssociatedFiles(0).errorcode = clsErr.Code.NoError
 
-        Dim iPara, iSp, i, j, iIdx As Integer
+        Dim iPara, iSp, i, iIdx As Integer
 
         sPath = "IODevice"
         If all Then xmlnsxsi = xLib.XmlGetValue(sXMLIODD, sPath, "xmlns:xsi")
@@ -789,41 +789,40 @@ Public Class clsIODD
         ' which is Nothing on a new instance. Every collection below is grown the same way.
         For i = 0 To iAnz - 1
             ReDim Preserve ProfileBody.DeviceIdentity.DeviceVariantCollection(i)
-            j = i
             sPath = "IODevice\ProfileBody\DeviceIdentity\DeviceVariantCollection" & _
                 "\DeviceVariant(" & i & ")"
             If all Then
-                ProfileBody.DeviceIdentity.DeviceVariantCollection(j).productId = _
+                ProfileBody.DeviceIdentity.DeviceVariantCollection(i).productId = _
                     xLib.XmlGetValue(sXMLIODD, sPath, "productId")
-                ProfileBody.DeviceIdentity.DeviceVariantCollection(j).hardwareRevision = _
+                ProfileBody.DeviceIdentity.DeviceVariantCollection(i).hardwareRevision = _
                     xLib.XmlGetValue(sXMLIODD, sPath, "hardwareRevision")
-                ProfileBody.DeviceIdentity.DeviceVariantCollection(j).firmwareRevision = _
+                ProfileBody.DeviceIdentity.DeviceVariantCollection(i).firmwareRevision = _
                     xLib.XmlGetValue(sXMLIODD, sPath, "firmwareRevision")
             End If
 
-            ProfileBody.DeviceIdentity.DeviceVariantCollection(j).deviceSymbol = _
+            ProfileBody.DeviceIdentity.DeviceVariantCollection(i).deviceSymbol = _
                 xLib.XMLTrim(xLib.XmlGetValue(sXMLIODD, sPath, "deviceSymbol"))
-            AddToAssociatedFiles(Me.ProfileBody.DeviceIdentity.DeviceVariantCollection(j).deviceSymbol, AssociatedFiles, 0)
-            ProfileBody.DeviceIdentity.DeviceVariantCollection(j).deviceSymbolImg = LoadImage( _
-                GetPathWithSlash(IODDFileName) & ProfileBody.DeviceIdentity.DeviceVariantCollection(j).deviceSymbol)
+            AddToAssociatedFiles(Me.ProfileBody.DeviceIdentity.DeviceVariantCollection(i).deviceSymbol, AssociatedFiles, 0)
+            ProfileBody.DeviceIdentity.DeviceVariantCollection(i).deviceSymbolImg = LoadImage( _
+                GetPathWithSlash(IODDFileName) & ProfileBody.DeviceIdentity.DeviceVariantCollection(i).deviceSymbol)
 
-            ProfileBody.DeviceIdentity.DeviceVariantCollection(j).deviceIcon = _
+            ProfileBody.DeviceIdentity.DeviceVariantCollection(i).deviceIcon = _
                 xLib.XMLTrim(xLib.XmlGetValue(sXMLIODD, sPath, "deviceIcon"))
-            AddToAssociatedFiles(Me.ProfileBody.DeviceIdentity.DeviceVariantCollection(j).deviceIcon, AssociatedFiles, 0)
-            ProfileBody.DeviceIdentity.DeviceVariantCollection(j).deviceIconImg = LoadImage( _
-                GetPathWithSlash(IODDFileName) & ProfileBody.DeviceIdentity.DeviceVariantCollection(j).deviceIcon)
+            AddToAssociatedFiles(Me.ProfileBody.DeviceIdentity.DeviceVariantCollection(i).deviceIcon, AssociatedFiles, 0)
+            ProfileBody.DeviceIdentity.DeviceVariantCollection(i).deviceIconImg = LoadImage( _
+                GetPathWithSlash(IODDFileName) & ProfileBody.DeviceIdentity.DeviceVariantCollection(i).deviceIcon)
 
             ' Variant texts are named ProductName/ProductText in V1.0 and Name/Description in
             ' V1.1. Both end up in Name and Description.
             If IOLCommNetProfile.IOLRevision = eIOLRevision.V10 Then
-                ProfileBody.DeviceIdentity.DeviceVariantCollection(j).Name.textId = _
+                ProfileBody.DeviceIdentity.DeviceVariantCollection(i).Name.textId = _
                     xLib.XmlGetValue(sXMLIODD, sPath & "\ProductName", "textId")
-                ProfileBody.DeviceIdentity.DeviceVariantCollection(j).Description.textId = _
+                ProfileBody.DeviceIdentity.DeviceVariantCollection(i).Description.textId = _
                     xLib.XmlGetValue(sXMLIODD, sPath & "\ProductText", "textId")
             Else
-                ProfileBody.DeviceIdentity.DeviceVariantCollection(j).Name.textId = _
+                ProfileBody.DeviceIdentity.DeviceVariantCollection(i).Name.textId = _
                     xLib.XmlGetValue(sXMLIODD, sPath & "\Name", "textId")
-                ProfileBody.DeviceIdentity.DeviceVariantCollection(j).Description.textId = _
+                ProfileBody.DeviceIdentity.DeviceVariantCollection(i).Description.textId = _
                     xLib.XmlGetValue(sXMLIODD, sPath & "\Description", "textId")
             End If
         Next
@@ -1127,8 +1126,7 @@ Public Class clsIODD
                 ReDim Preserve ProfileBody.DeviceFunction.UserInterface.MenuCollection(i)
                 sPath = "IODevice\ProfileBody\DeviceFunction\UserInterface\" & _
                         "MenuCollection\Menu(" & i & ")"
-                j = i
-                With ProfileBody.DeviceFunction.UserInterface.MenuCollection(j)
+                With ProfileBody.DeviceFunction.UserInterface.MenuCollection(i)
                     .id = xLib.XmlGetValue(sXMLIODD, sPath, "id")
                     .Name.textId = xLib.XmlGetValue(sXMLIODD, sPath & "\Name", "textId")
 
@@ -1232,7 +1230,6 @@ Public Class clsIODD
                         Connection(iCuPara)
                     sPath = "IODevice\CommNetworkProfile\TransportLayers" & _
                         "\PhysicalLayer\Connection(" & iCuPara & ")"
-                    j = iCuPara
                     Dim Anz, k As Integer
                     Dim sPath0 As String
                     'ProductRefs
@@ -1247,81 +1244,81 @@ Public Class clsIODD
                         CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).ProductRef(k) = _
                         xLib.XmlGetValue(sXMLIODD, sPath0, "productId")
                     Next
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Description.textId = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Description.textId = _
                         xLib.XmlGetValue(sXMLIODD, sPath & "\Description", "textId")
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).ConnectionTypeT = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).ConnectionTypeT = _
                         GetConnectionTypeT(sXMLIODD, sPath)
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).ConnectionSymbol = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).ConnectionSymbol = _
                         xLib.XmlGetValue(sXMLIODD, sPath, "connectionSymbol")
                     ' Only a non-empty symbol is recorded and loaded. Unlike the logo, symbol and
                     ' icon names, connectionSymbol is not passed through xLib.XMLTrim.
-                    If CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).ConnectionSymbol <> "" Then
-                        AddToAssociatedFiles(Me.CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).ConnectionSymbol, AssociatedFiles, 0)
-                        CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).ConnectionSymbolImg = LoadImage( _
-                            GetPathWithSlash(IODDFileName) & CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).ConnectionSymbol)
+                    If CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).ConnectionSymbol <> "" Then
+                        AddToAssociatedFiles(Me.CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).ConnectionSymbol, AssociatedFiles, 0)
+                        CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).ConnectionSymbolImg = LoadImage( _
+                            GetPathWithSlash(IODDFileName) & CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).ConnectionSymbol)
                     End If
 
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire1.Name.textId = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire1.Name.textId = _
                         xLib.XmlGetValue(sXMLIODD, sPath & "\Wire1\Name", "textId")
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire1.color = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire1.color = _
                         GetWireColor(sXMLIODD, sPath & "\Wire1")
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire1.wireFunction = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire1.wireFunction = _
                         GetWireFunction(sXMLIODD, sPath & "\Wire1")
 
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire2.Name.textId = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire2.Name.textId = _
                         xLib.XmlGetValue(sXMLIODD, sPath & "\Wire2\Name", "textId")
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire2.color = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire2.color = _
                         GetWireColor(sXMLIODD, sPath & "\Wire2")
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire2.wireFunction = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire2.wireFunction = _
                         GetWireFunction(sXMLIODD, sPath & "\Wire2")
 
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire3.Name.textId = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire3.Name.textId = _
                         xLib.XmlGetValue(sXMLIODD, sPath & "\Wire3\Name", "textId")
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire3.color = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire3.color = _
                         GetWireColor(sXMLIODD, sPath & "\Wire3")
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire3.wireFunction = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire3.wireFunction = _
                         GetWireFunction(sXMLIODD, sPath & "\Wire3")
 
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire4.Name.textId = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire4.Name.textId = _
                         xLib.XmlGetValue(sXMLIODD, sPath & "\Wire4\Name", "textId")
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire4.color = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire4.color = _
                         GetWireColor(sXMLIODD, sPath & "\Wire4")
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire4.wireFunction = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire4.wireFunction = _
                         GetWireFunction(sXMLIODD, sPath & "\Wire4")
 
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire5.Name.textId = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire5.Name.textId = _
                         xLib.XmlGetValue(sXMLIODD, sPath & "\Wire5\Name", "textId")
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire5.color = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire5.color = _
                         GetWireColor(sXMLIODD, sPath & "\Wire5")
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire5.wireFunction = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire5.wireFunction = _
                         GetWireFunction(sXMLIODD, sPath & "\Wire5")
 
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire6.Name.textId = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire6.Name.textId = _
                         xLib.XmlGetValue(sXMLIODD, sPath & "\Wire6\Name", "textId")
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire6.color = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire6.color = _
                         GetWireColor(sXMLIODD, sPath & "\Wire6")
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire6.wireFunction = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire6.wireFunction = _
                         GetWireFunction(sXMLIODD, sPath & "\Wire6")
 
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire7.Name.textId = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire7.Name.textId = _
                         xLib.XmlGetValue(sXMLIODD, sPath & "\Wire7\Name", "textId")
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire7.color = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire7.color = _
                         GetWireColor(sXMLIODD, sPath & "\Wire7")
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire7.wireFunction = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire7.wireFunction = _
                         GetWireFunction(sXMLIODD, sPath & "\Wire7")
 
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire8.Name.textId = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire8.Name.textId = _
                         xLib.XmlGetValue(sXMLIODD, sPath & "\Wire8\Name", "textId")
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire8.color = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire8.color = _
                         GetWireColor(sXMLIODD, sPath & "\Wire8")
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire8.wireFunction = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire8.wireFunction = _
                         GetWireFunction(sXMLIODD, sPath & "\Wire8")
 
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire9.Name.textId = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire9.Name.textId = _
                         xLib.XmlGetValue(sXMLIODD, sPath & "\Wire9\Name", "textId")
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire9.color = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire9.color = _
                         GetWireColor(sXMLIODD, sPath & "\Wire9")
-                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(j).Wire9.wireFunction = _
+                    CommNetworkProfile.TransportLayers.PhysicalLayer.Connection(iCuPara).Wire9.wireFunction = _
                         GetWireFunction(sXMLIODD, sPath & "\Wire9")
 
                 Next
@@ -1425,10 +1422,8 @@ Public Class clsIODD
             ReDim Preserve ExternalTextCollection.Language(0).Text(iS0)
             sPath = "IODevice\ExternalTextCollection\PrimaryLanguage" & _
                 "\Text(" & iS0 & ")"
-            i = 0
-            j = iS0
-            ExternalTextCollection.Language(i).Text(j).id = xLib.XmlGetValue(sXMLIODD, sPath, "id")
-            ExternalTextCollection.Language(i).Text(j).value = xLib.XmlGetValue(sXMLIODD, sPath, "value")
+            ExternalTextCollection.Language(0).Text(iS0).id = xLib.XmlGetValue(sXMLIODD, sPath, "id")
+            ExternalTextCollection.Language(0).Text(iS0).value = xLib.XmlGetValue(sXMLIODD, sPath, "value")
         Next
 
         If all Then
@@ -1438,10 +1433,8 @@ Public Class clsIODD
                 ReDim Preserve ExternalTextCollection.Language(0).TextRedefine(iS0)
                 sPath = "IODevice\ExternalTextCollection\PrimaryLanguage" & _
                     "\TextRedefine(" & iS0 & ")"
-                i = 0
-                j = iS0
-                ExternalTextCollection.Language(i).TextRedefine(j).id = xLib.XmlGetValue(sXMLIODD, sPath, "id")
-                ExternalTextCollection.Language(i).TextRedefine(j).value = xLib.XmlGetValue(sXMLIODD, sPath, "value")
+                ExternalTextCollection.Language(0).TextRedefine(iS0).id = xLib.XmlGetValue(sXMLIODD, sPath, "id")
+                ExternalTextCollection.Language(0).TextRedefine(iS0).value = xLib.XmlGetValue(sXMLIODD, sPath, "value")
 
             Next
         End If
@@ -1455,16 +1448,14 @@ Public Class clsIODD
         For iCuLang = 1 To iAnz
             ReDim Preserve ExternalTextCollection.Language(iCuLang)
             sPath = "IODevice\ExternalTextCollection\Language(" & (iCuLang - 1) & ")"
-            i = iCuLang
-            ExternalTextCollection.Language(i).xmllang = GetLanguage(xLib.XmlGetValue(sXMLIODD, sPath, "xml:lang"))
+            ExternalTextCollection.Language(iCuLang).xmllang = GetLanguage(xLib.XmlGetValue(sXMLIODD, sPath, "xml:lang"))
             sPath = "IODevice\ExternalTextCollection\Language(" & (iCuLang - 1) & ")\Text"
             iTextAnzahl = xLib.XmlGetNumberOfElements(sXMLIODD, sPath)
             For iS0 = 0 To iTextAnzahl - 1
                 ReDim Preserve ExternalTextCollection.Language(iCuLang).Text(iS0)
                 sPath = "IODevice\ExternalTextCollection\Language(" & (iCuLang - 1) & ")\Text(" & iS0 & ")"
-                j = iS0
-                ExternalTextCollection.Language(i).Text(j).id = xLib.XmlGetValue(sXMLIODD, sPath, "id")
-                ExternalTextCollection.Language(i).Text(j).value = xLib.XmlGetValue(sXMLIODD, sPath, "value")
+                ExternalTextCollection.Language(iCuLang).Text(iS0).id = xLib.XmlGetValue(sXMLIODD, sPath, "id")
+                ExternalTextCollection.Language(iCuLang).Text(iS0).value = xLib.XmlGetValue(sXMLIODD, sPath, "value")
 
             Next
 
@@ -1473,9 +1464,8 @@ Public Class clsIODD
             For iS0 = 0 To iTextAnzahl - 1
                 ReDim Preserve ExternalTextCollection.Language(iCuLang).TextRedefine(iS0)
                 sPath = "IODevice\ExternalTextCollection\Language(" & (iCuLang - 1) & ")\TextRedefine(" & iS0 & ")"
-                j = iS0
-                ExternalTextCollection.Language(i).TextRedefine(j).id = xLib.XmlGetValue(sXMLIODD, sPath, "id")
-                ExternalTextCollection.Language(i).TextRedefine(j).value = xLib.XmlGetValue(sXMLIODD, sPath, "value")
+                ExternalTextCollection.Language(iCuLang).TextRedefine(iS0).id = xLib.XmlGetValue(sXMLIODD, sPath, "id")
+                ExternalTextCollection.Language(iCuLang).TextRedefine(iS0).value = xLib.XmlGetValue(sXMLIODD, sPath, "value")
 
             Next
 
